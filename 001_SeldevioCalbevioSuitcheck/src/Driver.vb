@@ -8,6 +8,35 @@ Public Class Driver
 
         '*************************** FTDI SECTION ***************************
         Private Const FTDI_DESCRIPTION As String = "Suitcheck Tester"
+        ' Culture of the tester's seven-character calibration date (ddMMMyy, English months).
+        Private Const STR_CONVERSION_CULTUREINFO As String = "en-GB"
+        Private Const STR_LONGDATE As String = "dd/MM/yyyy HH:mm:ss.fff"
+        Private Const STR_SHORT_TIME_FORMAT As String = "HH:mm:ss:ff"
+        ' Messages passed to adviseDriverError and thrown.
+        Private Const STR_FTDI_ERROR As String = "The USB driver reported an error."
+        Private Const STR_FTDI_DATA_LOSS As String = "The tester has sent no data for 30 seconds."
+        Private Const STR_FTDI_RECEIVE_RETRY As String = "The tester did not answer the command."
+        Private Const COMMAND_NOT_PROCESSED As String = "The tester did not process the command."
+        Private Const CALL_NO_DEVICE_PRESENT As String = "No Suitcheck tester is present."
+        Private Const EV_HNDL_NOT_DEFD As String = "No handler is attached to adviseDataAvailable."
+        ' Console trace lines.
+        Private Const STR_TEST_STARTED As String = "Test started"
+        Private Const STR_TEST_ABORTED As String = "Test aborted on channel "
+        Private Const STR_CALL_START_TEST_CH_A As String = "Timer: start test channel A"
+        Private Const STR_CALL_START_TEST_CH_B As String = "Timer: start test channel B"
+        Private Const STR_CALL_ABORT_CH_A_TEST As String = "Timer: abort channel A"
+        Private Const STR_CALL_ABORT_CH_B_TEST As String = "Timer: abort channel B"
+        Private Const STR_RETURNED_FROM_CHA As String = "Timer: returned from channel A"
+        Private Const STR_RETURNED_FROM_CHB As String = "Timer: returned from channel B"
+        Private Const STR_RETURNED_FROM_TEST_CH_A As String = "Timer: returned from abort channel A"
+        Private Const STR_RETURNED_FROM_TEST_CH_B As String = "Timer: returned from abort channel B"
+        Private Const STR_RETURNED_FROM_START_CH_A As String = "Timer: returned from start channel A"
+        Private Const STR_RETURNED_FROM_START_CH_B As String = "Timer: returned from start channel B"
+        Private Const STR_CALL_GET_ABORT_MODE_CH_A As String = "Timer: read mode channel A"
+        Private Const STR_CALL_GET_ABORT_MODE_CH_B As String = "Timer: read mode channel B"
+        Private Const STR_RETURNED_FROM_ABORT_CH_A As String = "Timer: returned from mode channel A"
+        Private Const STR_RETURNED_FROM_ABORT_CH_B As String = "Timer: returned from mode channel B"
+        Private Const STR_TIMER_CALL_GETMODE_CH_B As String = "Timer: seconds tick"
         ' FTDI Commands
         Private Enum COMMANDS As Integer
             ''' <summary>
@@ -69,6 +98,16 @@ Public Class Driver
             complete = 6
             begin_test = 7
             calibrating = 8
+            ' The names the forms use for the same stages.
+            TEST_NONE = idle
+            TEST_RAW_START_PULSE = begin_test
+            TEST_RAW_PULSE = inflate_fast
+            TEST_LS = inflate_slow
+            TEST_RAW_STABILISATION = stabilising
+            TEST_RAW_MONITOR = prep_test
+            TEST_SUIT = testing
+            TEST_FS = complete
+            CalibrateEnd = complete
         End Enum
 
         ''' <summary>
@@ -196,7 +235,7 @@ Public Class Driver
             ' Received bytes are discarded here. The tick only tells the owner that the tester has
             ' sent data.
             If (ftdiDriver.NumInBytes >= 1) AndAlso (adviseTimerTickEvent IsNot Nothing) Then
-                ftdiDriver.PurgeIO(FTDI232Driver.PURGE.PURGE_ALL)
+                ftdiDriver.PurgeIO(FTDI232Driver.PURGE.PURGE_BOTH)
                 ' Rearms the 30-second check below. Only received data and test starts rearm it.
                 ftdiReentCheck = DateTime.Now
                 RaiseEvent adviseTimerTick(Me)
@@ -300,12 +339,12 @@ Public Class Driver
         Dim status As Boolean = False
         ' Every setup call still runs after an earlier one fails, but the And keeps status False,
         ' and the stages below are then skipped.
-        status = ftdiDriver.Open(portName, FTDI232Driver.DEVICE_INFO.DEVICE_NAME)
+        status = ftdiDriver.Open(portName, FTDI232Driver.DEVICE_INFO.SERIAL_NUMBER)
         ' 115200 baud, 8 data bits, 1 stop bit, no parity.
-        status = status And ftdiDriver.SetBaudRate(FTDI232Driver.BAUD_RATE.BR_115200)
-        status = status And ftdiDriver.SetDataCharacteristics(FTDI232Driver.WORD_LENGTH.BITS_8, _
-                                                         FTDI232Driver.STOP_BITS.STOP_BITS_1, _
-                                                         FTDI232Driver.PARITY.PARITY_NONE)
+        status = status And ftdiDriver.SetBaudRate(FTDI232Driver.BAUD_RATE.FT_BAUD_115200)
+        status = status And ftdiDriver.SetDataCharacteristics(FTDI232Driver.WORD_LENGTH.FT_BITS_8, _
+                                                         FTDI232Driver.STOP_BITS.FT_STOP_BITS_1, _
+                                                         FTDI232Driver.PARITY.FT_PARITY_NONE)
         status = status And ftdiDriver.RS232Power(True)
         status = status And IsOpen()
         ' An abort is sent to both channels before the configuration is read.
@@ -1108,11 +1147,11 @@ Public Class Driver
                 For DevInfoIndex As Short = 0 To DevInfoNumDevs - 1
                     ' DeviceInfo returns the device description as a String.
                     Status = FTDI232Driver.DeviceInfo(DevInfoIndex, DevInfoDescBuf, _
-                                        FTDI232Driver.DEVICE_INFO.DEVICE_DESCRIPTION)
+                                        FTDI232Driver.DEVICE_INFO.DESCRIPTION)
                     If ((Status = FTDI232Driver.FT_STATUS.FT_OK) And _
                         (DevInfoDescBuf = FTDI_DESCRIPTION)) Then
                         Status = FTDI232Driver.DeviceInfo(DevInfoIndex, DevInfoDescBuf, _
-                                            FTDI232Driver.DEVICE_INFO.DEVICE_NAME)
+                                            FTDI232Driver.DEVICE_INFO.SERIAL_NUMBER)
                         ' Scan the list
                         If ((Status = FTDI232Driver.FT_STATUS.FT_OK) And _
                             (Not (myDevices.Contains(DevInfoDescBuf)))) Then

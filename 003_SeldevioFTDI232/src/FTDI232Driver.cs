@@ -422,6 +422,20 @@ namespace Seldevio.FTDI232
 		//Support functions
 		
 		/// <summary>
+		/// Get the number of connected devices. The count is kept for DeviceInfo.
+		/// </summary>
+		/// <param name="numDevices">Number of devices.</param>
+		/// <returns></returns>
+		unsafe public static FT_STATUS NumberOfDevices(out uint numDevices)
+		{
+			uint count = 0;
+			FT_STATUS ftStatus = FT_ListDevices((void*) &count, null, FT_LIST_NUMBER_ONLY);
+			numDevices = count;
+			m_numDevices = (short) count;
+			return ftStatus;
+		}
+		
+		/// <summary>
 		/// Get device information.
 		/// </summary>
 		/// <param name="devNum">Zero-based device index.</param>
