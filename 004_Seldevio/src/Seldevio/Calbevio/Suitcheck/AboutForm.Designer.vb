@@ -79,10 +79,10 @@ Partial Class AboutForm
 		Me.labelContactDetails.ForeColor = System.Drawing.Color.FromArgb((CInt(Fix((CByte(125))))), (CInt(Fix((CByte(197))))), (CInt(Fix((CByte(251))))))
 		Me.labelContactDetails.Location = New System.Drawing.Point(17, 72)
 		Me.labelContactDetails.Name = "labelContactDetails"
-		Me.labelContactDetails.Size = New System.Drawing.Size(336, 22)
+		Me.labelContactDetails.Size = New System.Drawing.Size(336, 70)
 		Me.labelContactDetails.TabIndex = 8
 		Me.labelContactDetails.TextAlign = System.Drawing.ContentAlignment.MiddleLeft
-		Me.labelContactDetails.Visible = False
+		Me.labelContactDetails.Visible = True
 		' 
 		' labelCopyright
 		' 
@@ -94,7 +94,7 @@ Partial Class AboutForm
 		Me.labelCopyright.Size = New System.Drawing.Size(336, 24)
 		Me.labelCopyright.TabIndex = 7
 		Me.labelCopyright.TextAlign = System.Drawing.ContentAlignment.MiddleCenter
-		Me.labelCopyright.Visible = False
+		Me.labelCopyright.Visible = True
 		' 
 		' pictureBox
 		' 

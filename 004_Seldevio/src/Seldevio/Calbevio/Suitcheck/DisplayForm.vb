@@ -838,7 +838,7 @@ Public Class DisplayForm
         m_MaxSamples = driver.MaxSamples
 
         'Create the pressure parameter
-        Dim tmpPrmtr As New Parameter(SUIT_GRAPH_TITLE_PRESSURE, Parameter.DataTypes.DataFloat)
+        Dim tmpPrmtr As New Parameter(SUIT_GRAPH_TITLE_PRESSURE, Parameter.DataTypes.Single)
         ' This is the only parameter, and all other code reaches it as GetParameter(0).
         tmpPrmtr.Units = m_Units
         tmpPrmtr.ShortName = ""

@@ -263,7 +263,7 @@ Partial Public Class DisplayForm
             notesForm.Enabled = False
 
             'Create the pass/fail criteria
-            Dim tmpPrmtr As New Parameter(SUIT_GRAPH_TITLE_PRESSURE, Parameter.DataTypes.DataFloat)
+            Dim tmpPrmtr As New Parameter(SUIT_GRAPH_TITLE_PRESSURE, Parameter.DataTypes.Single)
             tmpPrmtr.Units = m_Units
             tmpPrmtr.ShortName = ""
             ' Legacy data is shown with no decimal places.

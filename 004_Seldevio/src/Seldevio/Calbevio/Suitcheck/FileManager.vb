@@ -242,7 +242,7 @@ Namespace Seldevio.Calbevio.Suitcheck
 
     Private Function GetInitialValue(ByVal param As Parameter) As Object
       Dim val As Object = Nothing
-      If param.DataType = Parameter.DataTypes.Float Then val = System.Single.NaN
+      If param.DataType = Parameter.DataTypes.Single Then val = System.Single.NaN
       If param.DataType = Parameter.DataTypes.Int32 Then val = Integer.MinValue
       If param.DataType = Parameter.DataTypes.Int64 Then val = Long.MinValue
       If param.DataType = Parameter.DataTypes.String Then val = ""

@@ -1,14 +1,14 @@
 Namespace Seldevio.Calbevio.Suitcheck
 Public Class MainClass
 	Public Const COPYRIGHT As String = "Copyright © 2006-2012 - Calbevio Limited"
-	Public Const CONTACT As String = "Tel: +44 (0)1632 960000" & vbLf & vbCr & "Web: www.supplier.example" & vbLf & vbCr & "Email: info@supplier.example"
+	Public Const CONTACT As String = "Tel: +44 (0)1632 960000" & vbCrLf & "Web: www.supplier.example" & vbCrLf & "Email: info@supplier.example"
 	''' <summary>
 	''' Kept in a shared field so the mutex lives as long as the process.
 	''' </summary>
 	Private Shared appMutex As System.Threading.Mutex
 
 	<STAThread()> _
-	Private Shared Sub Main(ByVal args As String())
+	Public Shared Sub Main(ByVal args As String())
 		' hold a named mutex for this application instance
 		appMutex = New System.Threading.Mutex(True, Seldevio.Calbevio.Suitcheck.MainForm.InstanceUniqueName)
 		' handle unhandled thread exceptions unless running under a debugger
