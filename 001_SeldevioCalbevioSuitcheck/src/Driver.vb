@@ -154,6 +154,11 @@ Public Class Driver
         Private started() As Boolean = {False, False}
         Private dataTimer As System.Timers.Timer
         Private ftdiBusy As Boolean
+        ''' <summary>
+        ''' Held by GetData for one command and its reply, so the UI thread and the timer thread never
+        ''' exchange with the tester at the same time.
+        ''' </summary>
+        Private ReadOnly exchangeLock As New Object
         Private m_numChannels As Integer
         Private m_maxSamples As Integer
         Private m_maxStabiliseSeconds As Integer
@@ -1216,6 +1221,7 @@ Public Class Driver
         ' Rounds repeat for up to 2 seconds in total, and each round allows INT_USB_RETRY
         ' attempts. A silent tester is therefore sent the command many times before an error is
         ' raised.
+        SyncLock exchangeLock
         While (success = False) AndAlso _
             (startTime.AddSeconds(2) > System.DateTime.Now)
             retryCount = INT_USB_RETRY
@@ -1288,6 +1294,7 @@ Public Class Driver
                 End If
             End If
         End While
+        End SyncLock
         If ((success = False) AndAlso (adviseDriverErrorEvent IsNot Nothing)) Then
             If (dataLoop = -1) Then
                 RaiseEvent adviseDriverError(Me, COMMAND_NOT_PROCESSED)
@@ -1332,6 +1339,7 @@ Public Class Driver
         Dim startTime As System.DateTime = DateTime.Now
         Dim dataLoop As Integer = 0
 
+        SyncLock exchangeLock
         While (success = False) AndAlso _
             (startTime.AddSeconds(2) > System.DateTime.Now)
             retryCount = INT_USB_RETRY
@@ -1392,6 +1400,7 @@ Public Class Driver
                 End If
             End If
         End While
+        End SyncLock
         If ((success = False) AndAlso (adviseDriverErrorEvent IsNot Nothing)) Then
             If (dataLoop = -1) Then
                 RaiseEvent adviseDriverError(Me, COMMAND_NOT_PROCESSED)
