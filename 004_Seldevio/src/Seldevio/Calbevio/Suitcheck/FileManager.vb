@@ -113,18 +113,18 @@ Namespace Seldevio.Calbevio.Suitcheck
         done = mXMLReader.Read()
         Select Case mXMLReader.LocalName
 
-          Case "FileHeaders"
-            If mXMLReader.IsStartElement("FileHeaders") Then
+          Case "FileHash"
+            If mXMLReader.IsStartElement("FileHash") Then
               ReadFileHeaders(mXMLReader)
             End If
 
-          Case "FileChecksum"
-            If mXMLReader.IsStartElement("FileChecksum") Then
+          Case "FileStrings"
+            If mXMLReader.IsStartElement("FileStrings") Then
               ReadHashHeaders(mXMLReader)
             End If
 
-          Case "ParameterSet"
-            If mXMLReader.IsStartElement("ParameterSet") Then
+          Case "DataStore"
+            If mXMLReader.IsStartElement("DataStore") Then
               If mDataFormat = DataFormats.XMLText Then
                 ReadDataStore(mXMLReader)
               Else
@@ -132,8 +132,8 @@ Namespace Seldevio.Calbevio.Suitcheck
               End If
             End If
 
-          Case "DataStore"
-            If mXMLReader.IsStartElement("DataStore") Then
+          Case "BinaryDataStore"
+            If mXMLReader.IsStartElement("BinaryDataStore") Then
               If mDataFormat = DataFormats.Binary Then
                 ReadBinaryDataStore(mXMLReader)
               Else
@@ -164,10 +164,10 @@ Namespace Seldevio.Calbevio.Suitcheck
       Do While done
         XMLReader.Read()
         Select Case XMLReader.LocalName
-          Case "FileHeaders"
-            done = False
           Case "FileHash"
-            If XMLReader.IsStartElement("FileHash") Then
+            done = False
+          Case "HashString"
+            If XMLReader.IsStartElement("HashString") Then
               ReadFileChecksum(XMLReader)
             End If
           Case "CreationDate"
@@ -198,19 +198,17 @@ Namespace Seldevio.Calbevio.Suitcheck
         Select Case XMLReader.LocalName
           Case ""
             ' Do nothing
-          Case "ParameterSet"
+          Case "FileStrings"
             done = False
-          Case "HashString"
-            If XMLReader.IsStartElement("HashString") Then
+          Case "ParameterSet"
+            If XMLReader.IsStartElement("ParameterSet") Then
               mParameterSet = New ParameterSet("")
               ReadParameters(XMLReader)
             End If
           Case Else
             If Not mHashHeaderString.Contains(XMLReader.LocalName) Then
               key = XMLReader.LocalName
-              XMLReader.Read()
-              mHashHeaderString.Add(key, XMLReader.Value)
-              XMLReader.Read()
+              mHashHeaderString.Add(key, XMLReader.ReadElementString())
             End If
         End Select
       Loop
@@ -304,7 +302,7 @@ Namespace Seldevio.Calbevio.Suitcheck
               RaiseProgress(10.0! + 90.0! * (CType(i, Single) / CType(mNumReadings, Single)))
               For j = 0 To mParameterSet.NumberOfParameters - 1
                 t = mParameterSet.GetParameter(j)
-                Select Case t.DataTypeString
+                Select Case Type.GetType(t.DataTypeString).Name
                   Case "Single"
                     t.Value = BinReader.ReadSingle()
                   Case "Int32"
@@ -350,7 +348,7 @@ Namespace Seldevio.Calbevio.Suitcheck
 
       For i = 0 To mParameterSet.NumberOfParameters - 1
         t = mParameterSet.GetParameter(i)
-        Select Case t.DataTypeString
+        Select Case Type.GetType(t.DataTypeString).Name
           Case "Single"
             ByteCount += Marshal.SizeOf(CObj(f))
           Case "Int32"
@@ -518,7 +516,7 @@ Namespace Seldevio.Calbevio.Suitcheck
           For j = 0 To mParameterSet.NumberOfParameters - 1
             t = mParameterSet.GetParameter(j)
             v = mDataStore.GetValue(t, i)
-            Select Case t.DataTypeString
+            Select Case Type.GetType(t.DataTypeString).Name
               Case "Single"
                 BinWriter.Write(DirectCast(v, Single))
               Case "Int32"
