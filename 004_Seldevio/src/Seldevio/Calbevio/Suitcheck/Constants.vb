@@ -80,7 +80,8 @@ Public Module Constants
 #End Region
 
 #Region "Status bar"
-    Public Const SUIT_PRESSURE_UNITS_KPA As String = "kPa"
+    ' The result shown until the tester reports one.
+    Public Const SUIT_PRESSURE_UNITS_KPA As String = "no result"
     Public Const SUIT_TEST_INFLATING As String = "Starting: "
     Public Const SUIT_LEAK_TEST As String = "Inflating: "
     Public Const SUIT_TEST_STABILISING As String = "Stabilising: "

@@ -566,7 +566,7 @@ Public Class DisplayForm
             Dim CurrentTestType As String = DECREASE_PRESSURE
             CurrentTestType += GetModeString(mode)
 
-            If (thisReading.StartsWith(SUIT_TEST_LEAK)) Then
+            If (thisReading.StartsWith(SUIT_TEST_LEAK)) AndAlso ds.NumReadings > 0 Then
                 'Display pressure reading
                 CurrentTestType += KPA_SECONDS
                 ' This shows the last stored reading from the data store, not the value read on
@@ -626,7 +626,7 @@ Public Class DisplayForm
         m_CreateNewFile = False
 
         'Set the form text
-        Me.Text = SUIT_TEST_ABORTED_TITLE & GetSuitDescriptor() & " - " & m_FileName
+        SetFormText(SUIT_TEST_ABORTED_TITLE & GetSuitDescriptor() & " - " & m_FileName)
 
         'Modify the status bar to reflect the change.
         SetStatusWidth(StatusBarPanels.controlPanelStart, 117)
@@ -646,7 +646,7 @@ Public Class DisplayForm
 
 
         'Set the form title back to the original.
-        Me.Text = PRODUCT_NAME
+        SetFormText(PRODUCT_NAME)
 
         ' The message box is modal, so it runs only after the form state and menus have been
         ' updated.

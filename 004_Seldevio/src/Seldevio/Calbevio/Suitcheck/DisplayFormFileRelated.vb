@@ -621,7 +621,7 @@ Partial Public Class DisplayForm
                     End If
                 End If
 
-                Me.Text = TEST_IN_PROGRESS & GetSuitDescriptor() & DISPLAYFORM_TITLE_CLOSED & m_FileName
+                SetFormText(TEST_IN_PROGRESS & GetSuitDescriptor() & DISPLAYFORM_TITLE_CLOSED & m_FileName)
 
                 ' From here on, closing the window saves the file.
                 m_CloseDown = False
