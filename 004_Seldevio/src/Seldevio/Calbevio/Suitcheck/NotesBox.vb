@@ -232,7 +232,7 @@ Public Class NotesBox
 
         ' The 16x16 pin drawn in OnPaint minus its border pixels. At width 60 this is X 43 to 57
         ' and Y 3 to 17.
-        If ptHere.X > Me.Width - 16 - 2 AndAlso ptHere.X < Me.Width - 2 AndAlso ptHere.Y > 2 AndAlso ptHere.Y < 18 Then
+        If ptHere.X > rHeader.Width - 16 - 1 AndAlso ptHere.X < rHeader.Width - 1 AndAlso ptHere.Y > 2 AndAlso ptHere.Y < 18 Then
 
             If Pinned Then
 

@@ -28,7 +28,7 @@ Partial Class SelectChannelForm
         Me._Button1.Location = New System.Drawing.Point(8, 8)
         Me._Button1.Name = "_Button1"
         Me._Button1.TabIndex = 0
-        Me._Button1.Text = "Button1"
+        Me._Button1.Text = "Suit A"
         '
         '_Button2
         '
@@ -37,7 +37,7 @@ Partial Class SelectChannelForm
         Me._Button2.Location = New System.Drawing.Point(96, 8)
         Me._Button2.Name = "_Button2"
         Me._Button2.TabIndex = 1
-        Me._Button2.Text = "Button2"
+        Me._Button2.Text = "Suit B"
         '
         'SelectChannelForm
         '
@@ -50,7 +50,7 @@ Partial Class SelectChannelForm
         Me.Name = "SelectChannelForm"
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
-        Me.Text = "SelectChannelForm"
+        Me.Text = "Select Channel"
         Me.ResumeLayout(False)
 
     End Sub
