@@ -59,8 +59,6 @@ static const int stage_seconds[] = { 2, 5, 3, 10, 3 };
 #define MAX_SAMPLE_COUNT 360
 #define MAX_STAB_SECONDS 600
 #define CALIBRATE_SECONDS 5
-/* Complete keeps sending this many samples, so a sample lost to a purge cannot hide the end. */
-#define COMPLETE_SAMPLES 3
 
 static const char *standards[] = { "ISO17491-M1", "ISO17491-M2", "HEADS", "Custom" };
 static const struct { const char *name; double pascals; int decimals; } units[] = {
@@ -87,7 +85,8 @@ static struct {
     int serial, standard, unit;
     char cal_date[7];
     unsigned char custom[46];
-    /* Set again at each open. */
+    /* Set again at each open; each open hands out a new handle, as the real driver does. */
+    DWORD handle;
     int open, channels, silent, button_pressed;
     double opened, sample_ms, leak, silent_after, button_after;
     struct channel ch[2];
@@ -181,11 +180,11 @@ static void advance(struct channel *c)
             c->passed = c->pressure >= LIMIT_PA;
         }
         if (t.silent_after >= 0 && c->samples >= t.silent_after)
-            t.silent = 1;
+            t.silent = 1, t.queued = 0;
     }
-    int due = (int)seconds;
-    int last = (int)stage_start + MAX_SAMPLE_COUNT + COMPLETE_SAMPLES;
-    while (c->sent < due && c->sent < last) {
+    /* Samples go on after the test completes, until the channel is aborted or started again, so a
+       sample lost to a purge cannot hide the end. */
+    while (c->sent < (int)seconds) {
         unsigned char sample = SAMPLE_BYTE;
         send_bytes(&sample, 1);
         c->sent++;
@@ -303,7 +302,7 @@ static int testers(void)
 
 static FT_STATUS checked(DWORD handle)
 {
-    return (t.open && handle == 1) ? FT_OK : FT_INVALID_HANDLE;
+    return (t.open && handle == t.handle) ? FT_OK : FT_INVALID_HANDLE;
 }
 
 FT_STATUS FT_ListDevices(void *arg1, void *arg2, DWORD flags)
@@ -344,8 +343,9 @@ FT_STATUS FT_OpenEx(void *arg1, DWORD flags, DWORD *handle)
     t.button_after = env("STANDIN_BUTTON_AFTER", -1);
     t.opened = now_ms();
     t.silent = t.button_pressed = t.queued = t.framed = 0;
+    t.ch[0].mode = t.ch[1].mode = IDLE;
+    *handle = ++t.handle;
     pthread_mutex_unlock(&lock);
-    *handle = 1;
     return FT_OK;
 }
 
