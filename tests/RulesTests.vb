@@ -1,0 +1,107 @@
+Imports System.Threading
+
+''' <summary>
+''' The rules a suit test rests on: the Driver's exchange with the tester, DataStore rows and
+''' Parameter checks.
+''' </summary>
+Public Class RulesTests
+
+    Private Shared Function OpenDriver() As Driver
+        Dim driver As New Driver
+        Assert.Equal(1UI, driver.NumDevices)
+        Assert.True(driver.Open(0))
+        Return driver
+    End Function
+
+    ''' <summary>
+    ''' Starts a test through the driver's timer and waits for the tester's test stage.
+    ''' </summary>
+    Private Shared Sub StartTesting(ByVal driver As Driver)
+        driver.DoStartTest(0, True)
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(10)
+        While driver.GetMode(0, False) <> Driver.TEST_MODES.testing AndAlso DateTime.Now < deadline
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    <Fact>
+    Public Sub RepliesAreFoundAmongTheSamplesTheTesterSends()
+        UseTester(sampleMs:=5)
+        Dim driver As Driver = OpenDriver()
+        Try
+            StartTesting(driver)
+            ' A sample byte arrives every 5 ms, so each reply comes with samples around it.
+            For i As Integer = 1 To 5
+                Assert.InRange(driver.ReadPressure(0), 1200.0F, 1650.0F)
+                Assert.Equal(Driver.TEST_MODES.testing, driver.GetMode(0, False))
+            Next
+            driver.DoAbort(0)
+            Assert.Equal(Driver.TEST_MODES.idle, driver.GetMode(0, False))
+        Finally
+            driver.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ATesterThatDoesNotAnswerFailsTheReadAfterItsRetries()
+        UseTester(sampleMs:=5, silentAfter:=0)
+        Dim driver As Driver = OpenDriver()
+        Dim errors As New List(Of String)
+        AddHandler driver.adviseDriverError, Sub(sender, message) errors.Add(message)
+        Try
+            driver.DoStartTest(0, True)
+            Thread.Sleep(1000)
+            Dim started As DateTime = DateTime.Now
+            Assert.Equal(-1.0F, driver.ReadPressure(0))
+            Assert.True(DateTime.Now - started >= TimeSpan.FromSeconds(2))
+            Assert.Equal(Driver.TEST_MODES.error, driver.GetMode(0, False))
+            Assert.Equal({"The tester did not answer the command.", "The tester did not answer the command."}, errors)
+        Finally
+            driver.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DataStoreKeepsCommittedRowsInOrderAndFindsThemAfterARehash()
+        Dim pressure As New Parameter("Pressure", Parameter.DataTypes.Single)
+        Dim parameters As New ParameterSet("set")
+        parameters.AddParameter(pressure)
+        Dim store As New DataStore("store")
+        Assert.Equal(0, store.NumReadings)
+        store.AddParameter(pressure)
+        For Each reading As Single In {1650.0F, 1640.5F}
+            pressure.Value = reading
+            store.CreateNewRow()
+            store.SetValue(pressure)
+            store.CommitDataRow()
+        Next
+        ' A row that is never committed is not a reading.
+        store.CreateNewRow()
+        Assert.Equal(2, store.NumReadings)
+
+        store.RehashParameters(parameters)
+        Assert.Equal(1650.0F, CSng(store.GetValue(pressure, 0)))
+        Assert.Equal(1640.5F, CSng(store.GetValue(pressure, 1)))
+    End Sub
+
+    <Fact>
+    Public Sub AParameterRefusesOtherTypesAndAlarmsBelowItsLowLimitOnlyWhenAllowed()
+        Dim pressure As New Parameter("Pressure", Parameter.DataTypes.Single)
+        Assert.Throws(Of ArgumentException)(Sub() pressure.Value = 1650)
+        Assert.Throws(Of ArgumentException)(Sub() pressure.AlarmLow = 1350.0R)
+        pressure.AlarmLow = 1350.0F
+        pressure.Value = 1300.0F
+        Assert.False(pressure.AlarmActive)
+
+        pressure.AlarmAllowed = True
+        Assert.True(pressure.AlarmActive)
+        pressure.CancelAlarm()
+        Assert.True(pressure.AlarmCancelled)
+        pressure.Value = 1400.0F
+        Assert.False(pressure.AlarmActive)
+        Assert.False(pressure.AlarmCancelled)
+        pressure.Value = Single.NaN
+        Assert.False(pressure.AlarmActive)
+    End Sub
+
+End Class

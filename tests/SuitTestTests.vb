@@ -1,0 +1,145 @@
+Imports System.IO
+
+''' <summary>
+''' Jobs 3 to 6 and 14: a suit test run in a DisplayForm against the tester stand-in.
+''' </summary>
+Public Class SuitTestTests
+
+    Private Shared Function NewTestFile() As String
+        Return Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sct")
+    End Function
+
+    Private Shared Function OpenMain() As MainForm
+        Dim main As New MainForm(New String() {})
+        Assert.True(main.OpenDevice())
+        main.Show()
+        Return main
+    End Function
+
+    Private Shared Function NewTestWindow(ByVal main As MainForm, ByVal file As String, Optional ByVal channel As Integer = 0) As DisplayForm
+        Dim display As New DisplayForm(main, file, True, channel, "")
+        display.MdiParent = main
+        display.Show()
+        Return display
+    End Function
+
+    ''' <summary>
+    ''' Clicks Start or Abort in the window's status bar.
+    ''' </summary>
+    Private Shared Sub ClickPanel(ByVal display As DisplayForm, ByVal panelName As String)
+        Dim panel As StatusBarPanel = CType(GetPrivate(display, panelName), StatusBarPanel)
+        CallPrivate(display, "StatusBar_PanelClick", display, New StatusBarPanelClickEventArgs(panel, MouseButtons.Left, 1, 0, 0))
+    End Sub
+
+    Private Shared Function PanelText(ByVal display As DisplayForm, ByVal panelName As String) As String
+        Return CType(GetPrivate(display, panelName), StatusBarPanel).Text
+    End Function
+
+    Private Shared Function Readings(ByVal store As DataStore, ByVal parameter As Parameter) As List(Of Single)
+        Return Enumerable.Range(0, store.NumReadings).Select(Function(i) CSng(store.GetValue(parameter, i))).ToList()
+    End Function
+
+    Private Shared Function DrawnCount(ByVal display As DisplayForm) As Integer
+        Return CType(GetPrivate(display, "ds"), DataStore).NumReadings
+    End Function
+
+    Private Shared Function Drawn(ByVal display As DisplayForm) As List(Of Single)
+        Return Readings(CType(GetPrivate(display, "ds"), DataStore), CType(GetPrivate(display, "ps"), ParameterSet).GetParameter(0))
+    End Function
+
+    <Theory>
+    <InlineData(0.5, True)>
+    <InlineData(3.0, False)>
+    Public Sub ATestEndsWithTheTestersResultAndIsSavedWithItsNotesOnClose(ByVal leak As Double, ByVal passed As Boolean)
+        UseTester(sampleMs:=10, leak:=leak)
+        Dim testFile As String = NewTestFile()
+        Using main As MainForm = OpenMain(), answers As New ModalAnswers(DialogResult.OK)
+            Dim display As DisplayForm = NewTestWindow(main, testFile)
+            CType(GetPrivate(display, "notesForm"), NotesBox).Notes = "Left sleeve patched" & vbCrLf & "Second line"
+            ClickPanel(display, "statusPanelStart")
+            Assert.True(PumpUntil(Function() PanelText(display, "statusPanelDate").StartsWith("Test finished"), 30))
+            Assert.Equal("Test finished: " & If(passed, "Passed", "Failed"), PanelText(display, "statusPanelDate"))
+            Assert.True(display.EnablePrintMenu())
+            Dim shown As List(Of Single) = Drawn(display)
+            Assert.True(shown.Count > 2)
+            Assert.Equal(passed, shown.Last() >= main.driver.LimPressure)
+
+            display.Close()
+            main.CloseDevice()
+
+            Dim saved As New FileManager(MY_DATA_FORMAT)
+            saved.DataFormat = FileManager.DataFormats.Binary
+            Assert.True(saved.ReadData(testFile))
+            Assert.Equal(passed.ToString, saved.GetCustomFileString(HEADER_FILE_RESULT))
+            Assert.Equal("2", saved.GetCustomFileString(HEADER_FILE_NUMLINES))
+            Assert.Equal("Second line", saved.GetCustomFileString(HEADER_FILE_USERLINEPREFIX & "1"))
+            Assert.Equal(3, saved.FileVersion)
+            Assert.Equal(shown, Readings(saved.DataStore, saved.ParameterSet.GetParameter(0)))
+            Assert.Empty(answers.Seen)
+        End Using
+        File.Delete(testFile)
+    End Sub
+
+    <Fact>
+    Public Sub AbortStopsTheTesterSavesNothingAndTheWindowCanStartAgain()
+        UseTester(sampleMs:=10)
+        Dim testFile As String = NewTestFile()
+        Using main As MainForm = OpenMain()
+            Dim display As DisplayForm = NewTestWindow(main, testFile)
+            ClickPanel(display, "statusPanelStart")
+            Assert.True(PumpUntil(Function() DrawnCount(display) > 2, 30))
+
+            ClickPanel(display, "statusPanelAbort")
+            Assert.Equal(Driver.TEST_MODES.idle, main.driver.GetMode(0, False))
+            Assert.Equal(0, DrawnCount(display))
+            Assert.Equal(117, CType(GetPrivate(display, "statusPanelStart"), StatusBarPanel).Width)
+
+            ' Started again, then closed during the test: the question is answered OK.
+            ClickPanel(display, "statusPanelStart")
+            Assert.True(PumpUntil(Function() DrawnCount(display) > 0, 30))
+            Using answers As New ModalAnswers(DialogResult.OK)
+                display.Close()
+                Assert.Single(answers.Seen)
+            End Using
+            Assert.True(display.IsDisposed)
+            Assert.Equal(Driver.TEST_MODES.idle, main.driver.GetMode(0, False))
+            main.CloseDevice()
+        End Using
+        Assert.False(File.Exists(testFile))
+    End Sub
+
+    <Fact>
+    Public Sub ATesterThatStopsSendingAbortsTheTestAndIsClosed()
+        UseTester(sampleMs:=300, silentAfter:=2)
+        Dim testFile As String = NewTestFile()
+        Using main As MainForm = OpenMain(), answers As New ModalAnswers(DialogResult.OK)
+            Dim display As DisplayForm = NewTestWindow(main, testFile)
+            ClickPanel(display, "statusPanelStart")
+            Assert.True(PumpUntil(Function() answers.Seen.Count > 0, 45))
+            Assert.Contains("Tester error: The tester has sent no data for 30 seconds.", answers.Seen(0))
+            Assert.Equal(0, main.driver.NumChannels)
+            Assert.True(display.CanClose)
+            Assert.False(display.CanPrint())
+            display.Close()
+        End Using
+        Assert.False(File.Exists(testFile))
+    End Sub
+
+    <Fact>
+    Public Sub ATestStartedOnTheTesterStartsEveryNewTestWindow()
+        UseTester(channels:=2, sampleMs:=100, buttonAfter:=5)
+        Using main As MainForm = OpenMain()
+            Dim windowA As DisplayForm = NewTestWindow(main, NewTestFile(), 0)
+            Dim windowB As DisplayForm = NewTestWindow(main, NewTestFile(), 1)
+            Assert.False(main.driver.TestChannelAvailableA OrElse main.driver.TestChannelAvailableB)
+            Assert.True(PumpUntil(Function() Not windowA.CanClose AndAlso Not windowB.CanClose, 20))
+            Assert.True(PumpUntil(Function() main.driver.GetMode(1, False) <> Driver.TEST_MODES.idle, 5))
+            ClickPanel(windowA, "statusPanelAbort")
+            ClickPanel(windowB, "statusPanelAbort")
+            windowA.Close()
+            windowB.Close()
+            main.CloseDevice()
+        End Using
+    End Sub
+
+End Class
