@@ -351,8 +351,8 @@ Public Class DisplayForm
         'Close the form if the file could not be created or opened.
         If Not (m_OpenFileSuccess) Then
             ' A form cannot close itself inside its constructor, so a failed create or open is
-            ' closed here, the first time it becomes visible.
-            Me.Close()
+            ' closed here, the first time it becomes visible, once Show has finished with it.
+            Me.BeginInvoke(New MethodInvoker(AddressOf Me.Close))
         End If
     End Sub
 
