@@ -31,22 +31,6 @@ Public Class SuitTestTests
         CallPrivate(display, "StatusBar_PanelClick", display, New StatusBarPanelClickEventArgs(panel, MouseButtons.Left, 1, 0, 0))
     End Sub
 
-    Private Shared Function PanelText(ByVal display As DisplayForm, ByVal panelName As String) As String
-        Return CType(GetPrivate(display, panelName), StatusBarPanel).Text
-    End Function
-
-    Private Shared Function Readings(ByVal store As DataStore, ByVal parameter As Parameter) As List(Of Single)
-        Return Enumerable.Range(0, store.NumReadings).Select(Function(i) CSng(store.GetValue(parameter, i))).ToList()
-    End Function
-
-    Private Shared Function DrawnCount(ByVal display As DisplayForm) As Integer
-        Return CType(GetPrivate(display, "ds"), DataStore).NumReadings
-    End Function
-
-    Private Shared Function Drawn(ByVal display As DisplayForm) As List(Of Single)
-        Return Readings(CType(GetPrivate(display, "ds"), DataStore), CType(GetPrivate(display, "ps"), ParameterSet).GetParameter(0))
-    End Function
-
     <Theory>
     <InlineData(0.5, True)>
     <InlineData(3.0, False)>

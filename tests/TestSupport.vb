@@ -41,9 +41,25 @@ Public Module TestSupport
         Return True
     End Function
 
+    Public Function PanelText(ByVal display As DisplayForm, ByVal panelName As String) As String
+        Return CType(GetPrivate(display, panelName), StatusBarPanel).Text
+    End Function
+
+    Public Function Readings(ByVal store As DataStore, ByVal parameter As Parameter) As List(Of Single)
+        Return Enumerable.Range(0, store.NumReadings).Select(Function(i) CSng(store.GetValue(parameter, i))).ToList()
+    End Function
+
+    Public Function DrawnCount(ByVal display As DisplayForm) As Integer
+        Return CType(GetPrivate(display, "ds"), DataStore).NumReadings
+    End Function
+
+    Public Function Drawn(ByVal display As DisplayForm) As List(Of Single)
+        Return Readings(CType(GetPrivate(display, "ds"), DataStore), CType(GetPrivate(display, "ps"), ParameterSet).GetParameter(0))
+    End Function
+
     ''' <summary>
-    ''' While it lives, each modal window that opens on this thread is closed with the answer, and
-    ''' the texts it held are kept in Seen.
+    ''' While it lives, each modal window that opens on this thread is closed with the answer, after
+    ''' the choice is made in it, and the texts it held are kept in Seen.
     ''' </summary>
     Public Class ModalAnswers
         Implements IDisposable
@@ -51,12 +67,15 @@ Public Module TestSupport
         Public ReadOnly Seen As New List(Of String)
         Private ReadOnly closer As New Timer()
 
-        Public Sub New(ByVal answer As DialogResult)
+        Public Sub New(ByVal answer As DialogResult, Optional ByVal choose As Action(Of Form) = Nothing)
             closer.Interval = 50
             AddHandler closer.Tick, Sub()
                                         For Each open As Form In Application.OpenForms
                                             If open.Modal AndAlso open.Visible AndAlso open.DialogResult = DialogResult.None Then
                                                 Seen.Add(open.Text & " " & String.Join(" ", TextsOf(open)))
+                                                If choose IsNot Nothing Then
+                                                    choose(open)
+                                                End If
                                                 open.DialogResult = answer
                                                 Return
                                             End If
