@@ -610,6 +610,11 @@ Public Class DisplayForm
         graph.Footer2 = SuitNumber
         graph.Footer3 = TestTimeDateResult
         graph.Notes = notesForm.Notes
+        ' Mono's printers place text in points whatever the page unit, so a printed page is drawn
+        ' in points; the preview keeps its own unit.
+        If Not CType(Sender, System.Drawing.Printing.PrintDocument).PrintController.IsPreview Then
+            E.Graphics.PageUnit = GraphicsUnit.Point
+        End If
         graph.PrintGraph(E)
 
     End Sub

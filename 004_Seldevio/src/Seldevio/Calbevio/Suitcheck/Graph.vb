@@ -452,8 +452,13 @@ Public Class Graph
     Public Sub PrintGraph(ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         Dim renderer As System.Windows.Forms.PaintEventArgs
         ' MarginBounds is passed as the clip rectangle so the graph is laid out inside the page
-        ' margins.
-        renderer = New System.Windows.Forms.PaintEventArgs(e.Graphics, e.MarginBounds)
+        ' margins. It is in hundredths of an inch, so a page drawn in points takes it in points.
+        Dim margins As System.Drawing.Rectangle = e.MarginBounds
+        If e.Graphics.PageUnit = System.Drawing.GraphicsUnit.Point Then
+            margins = New System.Drawing.Rectangle(margins.X * 72 \ 100, margins.Y * 72 \ 100, _
+                                                   margins.Width * 72 \ 100, margins.Height * 72 \ 100)
+        End If
+        renderer = New System.Windows.Forms.PaintEventArgs(e.Graphics, margins)
         DrawGraph(renderer, True)
     End Sub
 

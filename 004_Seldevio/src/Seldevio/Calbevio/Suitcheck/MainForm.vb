@@ -217,6 +217,8 @@ Public Class MainForm
         Dim printDialog As New PrintDialog
         printDialog.Document = ActivePrintDocument()
         If printDialog.ShowDialog(Me) = DialogResult.OK Then
+            'Mono's preview leaves its own controller on the document; pages go to the printer.
+            printDialog.Document.PrintController = New System.Drawing.Printing.StandardPrintController
             printDialog.Document.Print()
         End If
     End Sub
