@@ -10,7 +10,7 @@ Public Class FileTests
     ''' <summary>
     ''' Writes a test file with the headers, parameter and readings that DisplayForm.SaveFile writes.
     ''' </summary>
-    Private Shared Function SaveTestFile(ByVal version As Integer, ByVal suitNumber As String, ByVal values As Single(), ByVal notes As String()) As String
+    Friend Shared Function SaveTestFile(ByVal version As Integer, ByVal suitNumber As String, ByVal values As Single(), ByVal notes As String()) As String
         Dim saved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sct")
         Dim manager As New FileManager(MY_DATA_FORMAT)
         manager.DataFormat = FileManager.DataFormats.Binary
@@ -49,10 +49,10 @@ Public Class FileTests
         Return saved
     End Function
 
-    Private Shared Function OpenInWindow(ByVal main As MainForm, ByVal file As String) As DisplayForm
+    Friend Shared Function OpenInWindow(ByVal main As MainForm, ByVal file As String) As DisplayForm
         CallPrivate(main, "OpenTestFile", file)
         Application.DoEvents()
-        Return main.MdiChildren.OfType(Of DisplayForm).SingleOrDefault()
+        Return main.MdiChildren.OfType(Of DisplayForm).LastOrDefault()
     End Function
 
     Private Shared Function Notes(ByVal display As DisplayForm) As String
