@@ -81,6 +81,10 @@ Public Class MainForm
             Dim calibration As New CalibrationForm(Me)
             calibration.MdiParent = Me
             calibration.Show()
+            'Its tester details window stands beside it.
+            For Each details As TesterInfoForm In Me.MdiChildren.OfType(Of TesterInfoForm)()
+                details.Location = New Point(calibration.Right, calibration.Top)
+            Next
         ElseIf driver.NumChannels = 0 Then
             MessageBox.Show(Me, MESSAGE_NO_TESTER, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
