@@ -49,7 +49,7 @@ Public Class MainForm
         If Global.Suitcheck.Settings.Default.CallUpgrade Then
             Global.Suitcheck.Settings.Default.Upgrade()
             Global.Suitcheck.Settings.Default.CallUpgrade = False
-            Global.Suitcheck.Settings.Default.Save()
+            SaveSettings(Global.Suitcheck.Settings.Default)
         End If
 
         UpdateMenus()
@@ -274,11 +274,22 @@ Public Class MainForm
         settings.PassFailPressure = parametersForm.PassFailLimit
         settings.StabiliseSeconds = parametersForm.StabiliseTime
         settings.TestSeconds = parametersForm.TestTime
-        settings.Save()
+        SaveSettings(settings)
 
         If driver.NumChannels > 0 AndAlso Not SendCustomParameters(settings) Then
             MessageBox.Show(Me, MESSAGE_PARAMETERS_REFUSED, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End If
+    End Sub
+
+    ''' <summary>
+    ''' Every setting is set before the save: Mono writes a setting that still holds its default as
+    ''' empty, which empties the text settings.
+    ''' </summary>
+    Private Shared Sub SaveSettings(ByVal settings As Global.Suitcheck.Settings)
+        For Each setting As System.Configuration.SettingsProperty In settings.Properties
+            settings(setting.Name) = settings(setting.Name)
+        Next
+        settings.Save()
     End Sub
 
     ''' <summary>
