@@ -66,14 +66,12 @@ Partial Class MainForm
         'menuFileNew
         '
         Me.menuFileNew.Index = 0
-        Me.menuFileNew.Shortcut = System.Windows.Forms.Shortcut.CtrlN
         Me.menuFileNew.Text = "&New Test..."
         AddHandler Me.menuFileNew.Click, AddressOf Me.menuFileNew_Click
         '
         'menuFileOpen
         '
         Me.menuFileOpen.Index = 1
-        Me.menuFileOpen.Shortcut = System.Windows.Forms.Shortcut.CtrlO
         Me.menuFileOpen.Text = "&Open..."
         AddHandler Me.menuFileOpen.Click, AddressOf Me.menuFileOpen_Click
         '
@@ -91,7 +89,6 @@ Partial Class MainForm
         'menuFilePrint
         '
         Me.menuFilePrint.Index = 4
-        Me.menuFilePrint.Shortcut = System.Windows.Forms.Shortcut.CtrlP
         Me.menuFilePrint.Text = "&Print..."
         AddHandler Me.menuFilePrint.Click, AddressOf Me.menuFilePrint_Click
         '
@@ -133,7 +130,6 @@ Partial Class MainForm
         'menuHelpContents
         '
         Me.menuHelpContents.Index = 0
-        Me.menuHelpContents.Shortcut = System.Windows.Forms.Shortcut.F1
         Me.menuHelpContents.Text = "&Contents"
         AddHandler Me.menuHelpContents.Click, AddressOf Me.menuHelpContents_Click
         '
