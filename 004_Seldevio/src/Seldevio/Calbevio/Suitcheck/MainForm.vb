@@ -115,11 +115,8 @@ Public Class MainForm
             Me.Invoke(New MethodInvoker(AddressOf StartAllTests))
             Return
         End If
-        For Each child As Form In Me.MdiChildren
-            Dim display As DisplayForm = TryCast(child, DisplayForm)
-            If display IsNot Nothing Then
-                display.StartLogging()
-            End If
+        For Each display As DisplayForm In Me.MdiChildren.OfType(Of DisplayForm)()
+            display.StartLogging()
         Next
     End Sub
 
