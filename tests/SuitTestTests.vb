@@ -110,6 +110,27 @@ Public Class SuitTestTests
     End Sub
 
     <Fact>
+    Public Sub ATestStartedOnOneChannelWhileTheOtherRunsLeavesBothToTheirResults()
+        UseTester(channels:=2, sampleMs:=10)
+        Dim fileA As String = NewTestFile(), fileB As String = NewTestFile()
+        Using main As MainForm = OpenMain()
+            Dim windowA As DisplayForm = NewTestWindow(main, fileA, 0)
+            Dim windowB As DisplayForm = NewTestWindow(main, fileB, 1)
+            ClickPanel(windowB, "statusPanelStart")
+            Assert.True(PumpUntil(Function() DrawnCount(windowB) > 2, 30))
+            ClickPanel(windowA, "statusPanelStart")
+            Assert.True(PumpUntil(Function() PanelText(windowA, "statusPanelDate").StartsWith("Test finished") AndAlso _
+                                             PanelText(windowB, "statusPanelDate").StartsWith("Test finished"), 30))
+            windowA.Close()
+            windowB.Close()
+            main.CloseDevice()
+        End Using
+        Assert.True(File.Exists(fileA) AndAlso File.Exists(fileB))
+        File.Delete(fileA)
+        File.Delete(fileB)
+    End Sub
+
+    <Fact>
     Public Sub ATestStartedOnTheTesterStartsEveryNewTestWindow()
         UseTester(channels:=2, sampleMs:=100, buttonAfter:=5)
         Using main As MainForm = OpenMain()

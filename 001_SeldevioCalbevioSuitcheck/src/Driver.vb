@@ -1203,10 +1203,6 @@ Public Class Driver
                                     ByRef returnData As Byte(), _
                                     ByVal dataString As String, _
                                     ByVal delayTime As Integer) As Boolean
-        ' Polling is paused for the whole exchange, so a timer tick cannot purge or read the port
-        ' while a reply is pending. The saved state is restored at the end.
-        Dim tmrActive As Boolean = m_timerActive
-        m_timerActive = False
         Dim success As Boolean = False
         Dim retryCount As Integer
         Dim cmdStartTime As System.DateTime
@@ -1222,6 +1218,11 @@ Public Class Driver
         ' attempts. A silent tester is therefore sent the command many times before an error is
         ' raised.
         SyncLock exchangeLock
+        ' Polling is paused for the whole exchange, so a timer tick cannot purge or read the port
+        ' while a reply is pending. The saved state is restored at the end, still under the lock,
+        ' so an exchange waiting for the lock never saves the paused state of the one before it.
+        Dim tmrActive As Boolean = m_timerActive
+        m_timerActive = False
         While (success = False) AndAlso _
             (startTime.AddSeconds(2) > System.DateTime.Now)
             retryCount = INT_USB_RETRY
@@ -1294,6 +1295,7 @@ Public Class Driver
                 End If
             End If
         End While
+        m_timerActive = tmrActive
         End SyncLock
         If ((success = False) AndAlso (adviseDriverErrorEvent IsNot Nothing)) Then
             If (dataLoop = -1) Then
@@ -1315,7 +1317,6 @@ Public Class Driver
                 returnData(loopCtr) = tempBuf(loopCtr + dataLoop)
                 Next
             End If
-            m_timerActive = tmrActive
             GetData = success
     End Function
 
@@ -1328,8 +1329,6 @@ Public Class Driver
                                     ByRef returnData As Byte(), _
                                     ByVal dataString As Byte(), _
                                     ByVal delayTime As Integer) As Boolean
-        Dim tmrActive As Boolean = m_timerActive
-        m_timerActive = False
         Dim success As Boolean = False
         Dim retryCount As Integer
         Dim cmdStartTime As System.DateTime
@@ -1340,6 +1339,9 @@ Public Class Driver
         Dim dataLoop As Integer = 0
 
         SyncLock exchangeLock
+        ' Polling is paused and restored under the lock, as in the string overload.
+        Dim tmrActive As Boolean = m_timerActive
+        m_timerActive = False
         While (success = False) AndAlso _
             (startTime.AddSeconds(2) > System.DateTime.Now)
             retryCount = INT_USB_RETRY
@@ -1400,6 +1402,7 @@ Public Class Driver
                 End If
             End If
         End While
+        m_timerActive = tmrActive
         End SyncLock
         If ((success = False) AndAlso (adviseDriverErrorEvent IsNot Nothing)) Then
             If (dataLoop = -1) Then
@@ -1416,7 +1419,6 @@ Public Class Driver
                 returnData(loopCtr) = tempBuf(loopCtr + dataLoop)
             Next
         End If
-        m_timerActive = tmrActive
         GetData = success
     End Function
 
