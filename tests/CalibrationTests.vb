@@ -26,10 +26,11 @@ Public Class CalibrationTests
         Using main As New MainForm({MainForm.CALIBRATE_SWITCH})
             Dim calibration As CalibrationForm = OpenCalibration(main)
             Try
-                CType(GetPrivate(calibration, "nudSerial"), NumericUpDown).Value = 2345
+                ' 4242 is hex 1092: its low byte is above 127.
+                CType(GetPrivate(calibration, "nudSerial"), NumericUpDown).Value = 4242
                 CallPrivate(calibration, "bSetSerial_Click", calibration, EventArgs.Empty)
-                Assert.Equal(2345, main.driver.SerialNumber)
-                Assert.Equal("Serial No.: 2345", DetailsLine(main, "lblSNo"))
+                Assert.Equal(4242, main.driver.SerialNumber)
+                Assert.Equal("Serial No.: 4242", DetailsLine(main, "lblSNo"))
 
                 CallPrivate(calibration, "bSetCalDate_Click", calibration, EventArgs.Empty)
                 Assert.Equal(DateTime.Today, main.driver.CalDate)

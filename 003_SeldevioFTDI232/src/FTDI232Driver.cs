@@ -806,7 +806,8 @@ namespace Seldevio.FTDI232
 			
 			uint bytesWritten;
 			uint bytesToWrite;
-			ASCIIEncoding encoding = new ASCIIEncoding();
+			// Latin-1 writes each character 0 to 255 as the one byte it stands for.
+			Encoding encoding = Encoding.GetEncoding("iso-8859-1");
 			byte[] arr = encoding.GetBytes(str);
 			bytesToWrite = (uint) arr.Length;
 			
