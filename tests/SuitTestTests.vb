@@ -110,6 +110,26 @@ Public Class SuitTestTests
     End Sub
 
     <Fact>
+    Public Sub ClosingASavedFilesWindowLeavesTheRunningTestAndItsChannelAlone()
+        UseTester(sampleMs:=10)
+        Dim testFile As String = NewTestFile()
+        Dim saved As String = FileTests.SaveTestFile(3, "S-3", {1650.0F, 1640.0F}, {})
+        Using main As MainForm = OpenMain()
+            Dim display As DisplayForm = NewTestWindow(main, testFile)
+            ClickPanel(display, "statusPanelStart")
+            Assert.True(PumpUntil(Function() DrawnCount(display) > 2, 30))
+            FileTests.OpenInWindow(main, saved).Close()
+            Assert.False(main.driver.TestChannelAvailableA)
+            Assert.True(PumpUntil(Function() PanelText(display, "statusPanelDate").StartsWith("Test finished"), 30))
+            display.Close()
+            main.CloseDevice()
+        End Using
+        Assert.True(File.Exists(testFile))
+        File.Delete(testFile)
+        File.Delete(saved)
+    End Sub
+
+    <Fact>
     Public Sub ATestStartedOnOneChannelWhileTheOtherRunsLeavesBothToTheirResults()
         UseTester(channels:=2, sampleMs:=10)
         Dim fileA As String = NewTestFile(), fileB As String = NewTestFile()

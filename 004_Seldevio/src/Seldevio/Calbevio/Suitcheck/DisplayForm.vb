@@ -44,6 +44,9 @@ Public Class DisplayForm
     'Is the seconds timer advised ?
     Private m_advisedTimer As Boolean
 
+    'Did this window capture its channel ? Only a new-test window does.
+    Private m_CapturedChannel As Boolean
+
     'File Name for this graph
     Private m_FileName As String
     Private m_FilePath As String
@@ -215,6 +218,7 @@ Public Class DisplayForm
 
             'Initiate the control channel and trigger a test on fall of switch.
             driver.DoCaptureChannel(m_TestChannel)
+            m_CapturedChannel = True
             ' While True, OnTimerSecondsTick starts logging by itself once the device enters a
             ' pre-test stage.
             m_advisedTimer = True
@@ -293,10 +297,12 @@ Public Class DisplayForm
 
         'Release the driver.
         RemoveHandler driver.adviseDriverError, AddressOf Me.OnDriverError
-        ' This runs on every close, including for loaded files. The channel is released and then
-        ' aborted.
-        driver.DoReleaseChannel(m_TestChannel)
-        driver.DoAbort(m_TestChannel)
+        ' A new-test window releases its channel and then aborts it. A window that shows a saved
+        ' or legacy file captured no channel and sends nothing to the tester.
+        If m_CapturedChannel Then
+            driver.DoReleaseChannel(m_TestChannel)
+            driver.DoAbort(m_TestChannel)
+        End If
 
         If (m_advisedTimer) Then
             'Remove the timer as an advise stream to redraw the data.
