@@ -156,7 +156,8 @@ Public Class Driver
         Private ftdiBusy As Boolean
         ''' <summary>
         ''' Held by GetData for one command and its reply, so the UI thread and the timer thread never
-        ''' exchange with the tester at the same time.
+        ''' exchange with the tester at the same time. The writes that turn polling on or off for a
+        ''' test hold it too, so none falls between an exchange's pause and restore of polling.
         ''' </summary>
         Private ReadOnly exchangeLock As New Object
         Private m_numChannels As Integer
@@ -817,8 +818,10 @@ Public Class Driver
                 If (ftdiBool = True) Then
                     Console.WriteLine("Test Started (" + System.DateTime.Now.ToString("HH:mm:ss:ff") + ")")
                     ftdiReentCheck = DateTime.Now
+                    SyncLock exchangeLock
                     m_timerActive = True
                     testChannel(channel) = True
+                    End SyncLock
                 End If
             Else
                 Throw New System.Exception("Attempt to start test on invalid channel number")
@@ -899,6 +902,7 @@ Public Class Driver
                     ' channel is under test.
                     If (retMode = Driver.TEST_MODES.complete) Then
                         ' Release the channel to allow next one to start.
+                        SyncLock exchangeLock
                         started(channel) = False
                         testChannel(channel) = False
                         If (m_numChannels = 1) Then
@@ -910,6 +914,7 @@ Public Class Driver
                                 m_timerActive = False
                             End If
                         End If
+                        End SyncLock
                 End If
                 Return retMode
             End If
@@ -937,8 +942,10 @@ Public Class Driver
             ' Move onto next state when tester is happy.
             Console.WriteLine(STR_TEST_STARTED + " (" + System.DateTime.Now.ToString(STR_SHORT_TIME_FORMAT) + ")")
             ftdiReentCheck = DateTime.Now
+            SyncLock exchangeLock
             m_timerActive = True
             testChannel(channel) = True
+            End SyncLock
         End If
         DoStartTestChannel = retData
     End Function
@@ -958,6 +965,7 @@ Public Class Driver
             retData = (LRB(1) = 1)
         End If
         Console.WriteLine(STR_TEST_ABORTED + channel.ToString)
+        SyncLock exchangeLock
         testChannel(channel) = False
         If (m_numChannels = 1) Then
             If (testChannel(0) = False) Then
@@ -968,6 +976,7 @@ Public Class Driver
                 m_timerActive = False
             End If
         End If
+        End SyncLock
         DoAbortTest = retData
     End Function
 
