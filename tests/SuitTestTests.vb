@@ -129,6 +129,25 @@ Public Class SuitTestTests
         File.Delete(saved)
     End Sub
 
+    ''' <summary>
+    ''' Clicks Start while another thread keeps reading the other channel's mode, as the other
+    ''' window's once-a-second read does, so an exchange waits for the tester when the start's ends.
+    ''' </summary>
+    Private Shared Sub StartWhileTheOtherChannelIsRead(ByVal main As MainForm, ByVal display As DisplayForm, ByVal other As Integer)
+        Dim reading As Boolean = True
+        Dim reader As New Threading.Thread(Sub()
+                                               While reading
+                                                   main.driver.GetMode(other, False)
+                                                   Threading.Thread.Sleep(1)
+                                               End While
+                                           End Sub)
+        reader.Start()
+        ClickPanel(display, "statusPanelStart")
+        PumpUntil(Function() False, 1.5)
+        reading = False
+        reader.Join()
+    End Sub
+
     <Fact>
     Public Sub ATestStartedOnOneChannelWhileTheOtherRunsLeavesBothToTheirResults()
         UseTester(channels:=2, sampleMs:=10)
@@ -136,9 +155,9 @@ Public Class SuitTestTests
         Using main As MainForm = OpenMain()
             Dim windowA As DisplayForm = NewTestWindow(main, fileA, 0)
             Dim windowB As DisplayForm = NewTestWindow(main, fileB, 1)
-            ClickPanel(windowB, "statusPanelStart")
+            StartWhileTheOtherChannelIsRead(main, windowB, 0)
             Assert.True(PumpUntil(Function() DrawnCount(windowB) > 2, 30))
-            ClickPanel(windowA, "statusPanelStart")
+            StartWhileTheOtherChannelIsRead(main, windowA, 1)
             Assert.True(PumpUntil(Function() PanelText(windowA, "statusPanelDate").StartsWith("Test finished") AndAlso _
                                              PanelText(windowB, "statusPanelDate").StartsWith("Test finished"), 30))
             windowA.Close()
