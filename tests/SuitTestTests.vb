@@ -152,18 +152,29 @@ Public Class SuitTestTests
     Public Sub ATestStartedOnOneChannelWhileTheOtherRunsLeavesBothToTheirResults()
         UseTester(channels:=2, sampleMs:=10)
         Dim fileA As String = NewTestFile(), fileB As String = NewTestFile()
-        Using main As MainForm = OpenMain()
-            Dim windowA As DisplayForm = NewTestWindow(main, fileA, 0)
-            Dim windowB As DisplayForm = NewTestWindow(main, fileB, 1)
-            StartWhileTheOtherChannelIsRead(main, windowB, 0)
-            Assert.True(PumpUntil(Function() DrawnCount(windowB) > 2, 30))
-            StartWhileTheOtherChannelIsRead(main, windowA, 1)
-            Assert.True(PumpUntil(Function() PanelText(windowA, "statusPanelDate").StartsWith("Test finished") AndAlso _
-                                             PanelText(windowB, "statusPanelDate").StartsWith("Test finished"), 30))
-            windowA.Close()
-            windowB.Close()
-            main.CloseDevice()
-        End Using
+        ' The driver's trace tells how often the timer sent each deferred start.
+        Dim trace As New StringWriter, console As TextWriter = System.Console.Out
+        System.Console.SetOut(TextWriter.Synchronized(trace))
+        Try
+            Using main As MainForm = OpenMain()
+                Dim windowA As DisplayForm = NewTestWindow(main, fileA, 0)
+                Dim windowB As DisplayForm = NewTestWindow(main, fileB, 1)
+                StartWhileTheOtherChannelIsRead(main, windowB, 0)
+                Assert.True(PumpUntil(Function() DrawnCount(windowB) > 2, 30))
+                StartWhileTheOtherChannelIsRead(main, windowA, 1)
+                Assert.True(PumpUntil(Function() PanelText(windowA, "statusPanelDate").StartsWith("Test finished") AndAlso _
+                                                 PanelText(windowB, "statusPanelDate").StartsWith("Test finished"), 30))
+                windowA.Close()
+                windowB.Close()
+                main.CloseDevice()
+            End Using
+        Finally
+            System.Console.SetOut(console)
+        End Try
+        For Each channel As String In {"A", "B"}
+            Assert.Single(trace.ToString().Split({vbLf}, StringSplitOptions.None), _
+                          Function(line) line.StartsWith("Timer: returned from start channel " & channel))
+        Next
         Assert.True(File.Exists(fileA) AndAlso File.Exists(fileB))
         File.Delete(fileA)
         File.Delete(fileB)

@@ -258,20 +258,25 @@ Public Class Driver
         End If
 
         ' Deferred requests are handled one per tick, in this order: aborts, then starts, then
-        ' pending mode reads. Each branch exits, so that tick raises no seconds tick.
+        ' pending mode reads. Each branch exits, so that tick raises no seconds tick. The tick
+        ' holds ftdiBusy while it sends one, so a later tick neither polls nor sends the same
+        ' request again before it is done.
         If ftdiBusy = False Then
+            ftdiBusy = True
             ' Restart Tester
             If (m_abortTesterA = True) Then
                 m_abortTesterA = False
                 Console.WriteLine(STR_CALL_START_TEST_CH_A)
                 DoAbortTest(0)
                 Console.WriteLine(STR_RETURNED_FROM_CHA)
+                ftdiBusy = False
                 Exit Sub
             ElseIf (m_abortTesterB = True) Then
                 m_abortTesterB = False
                 Console.WriteLine(STR_CALL_START_TEST_CH_B)
                 DoAbortTest(1)
                 Console.WriteLine(STR_RETURNED_FROM_CHB)
+                ftdiBusy = False
                 Exit Sub
             ElseIf (m_startTimerA = True) Then
                 ' A deferred start always sends an abort to the same channel before the start
@@ -283,6 +288,7 @@ Public Class Driver
                 Console.WriteLine(STR_CALL_START_TEST_CH_A)
                 DoStartTestChannel(0)
                 Console.WriteLine(STR_RETURNED_FROM_START_CH_A)
+                ftdiBusy = False
                 Exit Sub
             ElseIf (m_startTimerB = True) Then
                 Console.WriteLine(STR_CALL_ABORT_CH_B_TEST)
@@ -292,6 +298,7 @@ Public Class Driver
                 Console.WriteLine(STR_CALL_START_TEST_CH_B)
                 DoStartTestChannel(1)
                 Console.WriteLine(STR_RETURNED_FROM_START_CH_B)
+                ftdiBusy = False
                 Exit Sub
             ElseIf (m_abortInProgressA = True) Then
                 ' Completes an asynchronous GetMode call. The mode is read synchronously and
@@ -300,14 +307,17 @@ Public Class Driver
                 Console.WriteLine(STR_CALL_GET_ABORT_MODE_CH_A)
                 m_modeA = GetMode(0, False)
                 Console.WriteLine(STR_RETURNED_FROM_ABORT_CH_A)
+                ftdiBusy = False
                 Exit Sub
             ElseIf (m_abortInProgressB = True) Then
                 m_abortInProgressB = False
                 Console.WriteLine(STR_CALL_GET_ABORT_MODE_CH_B)
                 m_modeB = GetMode(1, False)
                 Console.WriteLine(STR_RETURNED_FROM_ABORT_CH_B)
+                ftdiBusy = False
                 Exit Sub
             End If
+            ftdiBusy = False
         End If
         ' Counts 100 ms ticks while no channel is under test and raises adviseTimerSecondsTick
         ' every tenth tick, about once a second. With one channel, only channel 0 is checked.
@@ -367,6 +377,10 @@ Public Class Driver
             ' Enable the timer events
             status = status And ChannelParams()
         End If
+        ' A tester that fails any stage is closed again.
+        If (status = False) Then
+            Close()
+        End If
         Open = status
     End Function
 
@@ -383,7 +397,14 @@ Public Class Driver
             devices.Remove(portName)
             portName = ""
             ' With zero channels, start and capture calls throw, aborts do nothing and GetMode
-            ' returns error.
+            ' returns error. No channel stays held or under test, polling stays off and no tick
+            ' stays busy, for the next tester opened.
+            started = New Boolean() {False, False}
+            SyncLock exchangeLock
+            testChannel = New Boolean() {False, False}
+            m_timerActive = False
+            End SyncLock
+            ftdiBusy = False
             m_numChannels = 0
             m_maxSamples = 0
             m_maxStabiliseSeconds = 0
@@ -1312,11 +1333,11 @@ Public Class Driver
             Else
                 RaiseEvent adviseDriverError(Me, STR_FTDI_RECEIVE_RETRY)
             End If
-        ElseIf (minBufSize = maxBufSize) Then
+        ElseIf (success = True) AndAlso (minBufSize = maxBufSize) Then
             For loopCtr As Integer = 0 To minBufSize - 1
                 returnData(loopCtr) = tempBuf(loopCtr + dataLoop)
             Next
-        Else
+        ElseIf (success = True) Then
             ' The variable-length copy is clamped to the caller's buffer, so a reply longer than
             ' returnData is truncated.
             If (bytesRead > returnData.Length) Then
@@ -1419,11 +1440,11 @@ Public Class Driver
             Else
                 RaiseEvent adviseDriverError(Me, STR_FTDI_RECEIVE_RETRY)
             End If
-        ElseIf (minBufSize = maxBufSize) Then
+        ElseIf (success = True) AndAlso (minBufSize = maxBufSize) Then
             For loopCtr As Integer = 0 To minBufSize - 1
                 returnData(loopCtr) = tempBuf(loopCtr + dataLoop)
             Next
-        Else
+        ElseIf (success = True) Then
             For loopCtr As Integer = 0 To bytesRead - 1
                 returnData(loopCtr) = tempBuf(loopCtr + dataLoop)
             Next
