@@ -64,15 +64,21 @@ Public Class RulesTests
     <Fact>
     Public Sub DataStoreKeepsCommittedRowsInOrderAndFindsThemAfterARehash()
         Dim pressure As New Parameter("Pressure", Parameter.DataTypes.Single)
+        ' Made last, so it holds the newest hash.
+        Dim limit As New Parameter("Limit", Parameter.DataTypes.Single)
         Dim parameters As New ParameterSet("set")
         parameters.AddParameter(pressure)
+        parameters.AddParameter(limit)
         Dim store As New DataStore("store")
         Assert.Equal(0, store.NumReadings)
         store.AddParameter(pressure)
+        store.AddParameter(limit)
+        limit.Value = 1350.0F
         For Each reading As Single In {1650.0F, 1640.5F}
             pressure.Value = reading
             store.CreateNewRow()
             store.SetValue(pressure)
+            store.SetValue(limit)
             store.CommitDataRow()
         Next
         ' A row that is never committed is not a reading.
@@ -82,6 +88,7 @@ Public Class RulesTests
         store.RehashParameters(parameters)
         Assert.Equal(1650.0F, CSng(store.GetValue(pressure, 0)))
         Assert.Equal(1640.5F, CSng(store.GetValue(pressure, 1)))
+        Assert.Equal(1350.0F, CSng(store.GetValue(limit, 1)))
     End Sub
 
     <Fact>

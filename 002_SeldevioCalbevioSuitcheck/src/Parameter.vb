@@ -798,11 +798,11 @@ Public Class Parameter
     ' Comments: 
     '-------------------------------------------------------------------------------
     Public Shared Function GetNextHash() As String
-        ' Returns the current counter value and then advances it; this is the same shared counter
-        ' the constructor uses.
+        ' Advances the counter and then returns it, as the constructor does, so the hash is one no
+        ' parameter holds yet.
         Dim i As Integer
-        i = mCounter
         mCounter = mCounter + 1
+        i = mCounter
         Return i.ToString
     End Function
 
