@@ -326,13 +326,12 @@ FT_STATUS FT_ListDevices(void *arg1, void *arg2, DWORD flags)
 
 FT_STATUS FT_OpenEx(void *arg1, DWORD flags, DWORD *handle)
 {
-    /* Only the first tester is played; the name is compared over its known length, because
-       FTDI232Driver passes it without a terminator. */
+    /* Only the first tester is played; the name arrives as a NUL-terminated string. */
     char first[16];
     strcpy(first, SERIAL_PREFIX);
     first[strlen(SERIAL_PREFIX) - 1] = '1';
     *handle = 0xFFFFFFFFu;
-    if (testers() < 1 || flags != FT_OPEN_BY_SERIAL_NUMBER || memcmp(arg1, first, strlen(first)) != 0)
+    if (testers() < 1 || flags != FT_OPEN_BY_SERIAL_NUMBER || strcmp(arg1, first) != 0)
         return FT_DEVICE_NOT_FOUND;
     pthread_mutex_lock(&lock);
     t.open = 1;

@@ -61,6 +61,55 @@ Public Class RulesTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Made on a thread that has ended, so no stack slot keeps it from the collector.
+    ''' </summary>
+    Private Shared Sub MakeAndDropADriver()
+        Dim maker As New Thread(Sub()
+                                    Dim unused As New Driver
+                                End Sub)
+        maker.Start()
+        maker.Join()
+    End Sub
+
+    <Fact>
+    Public Sub ADriverMadeOrFinalizedBesideAnOpenTesterLeavesItOpen()
+        UseTester()
+        Dim driver As Driver = OpenDriver()
+        Try
+            MakeAndDropADriver()
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
+            Assert.Equal(Driver.TEST_MODES.idle, driver.GetMode(0, False))
+        Finally
+            driver.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReadsBesideTheReadThreadNeverWaitForEachOther()
+        UseTester()
+        Dim serial As String = Nothing
+        Seldevio.FTDI232.FTDI232Driver.NumberOfDevices(0UI)
+        Seldevio.FTDI232.FTDI232Driver.DeviceInfo(0, serial, Seldevio.FTDI232.FTDI232Driver.DEVICE_INFO.SERIAL_NUMBER)
+        Dim port As New Seldevio.FTDI232.FTDI232Driver
+        Assert.True(port.Open(serial, Seldevio.FTDI232.FTDI232Driver.DEVICE_INFO.SERIAL_NUMBER))
+        port.SetReadThread(True, 1024)
+        Dim reader As New Thread(Sub()
+                                     Dim buffer(9) As Byte
+                                     Dim deadline As DateTime = DateTime.Now.AddSeconds(2)
+                                     While DateTime.Now < deadline
+                                         port.ReadBytes(buffer)
+                                     End While
+                                 End Sub)
+        reader.IsBackground = True
+        reader.Start()
+        Dim finished As Boolean = reader.Join(10000)
+        port.SetReadThread(False, 0)
+        port.Close()
+        Assert.True(finished)
+    End Sub
+
     <Fact>
     Public Sub DataStoreKeepsCommittedRowsInOrderAndFindsThemAfterARehash()
         Dim pressure As New Parameter("Pressure", Parameter.DataTypes.Single)

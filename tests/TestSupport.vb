@@ -14,8 +14,8 @@ Public Module TestSupport
     Public Sub UseTester(Optional ByVal testers As Integer = 1, Optional ByVal channels As Integer = 1, _
                          Optional ByVal sampleMs As Integer = 20, Optional ByVal leak As Double = 0.5, _
                          Optional ByVal silentAfter As Integer = -1, Optional ByVal buttonAfter As Double = -1)
-        ' The program has one Driver for its life; the tests make one each. FTDI232Driver's
-        ' finalizer closes every handle in its shared list, so earlier tests' drivers go first.
+        ' The program has one Driver for its life; the tests make one each, and earlier tests'
+        ' drivers are finalized here rather than while this test runs.
         GC.Collect()
         GC.WaitForPendingFinalizers()
         Environment.SetEnvironmentVariable("STANDIN_TESTERS", testers.ToString)

@@ -297,19 +297,20 @@ namespace Seldevio.FTDI232
 		//DLL constructor and destructor
 		public FTDI232Driver()
 		{
-			// Each new instance replaces the static list, so handles recorded by earlier instances
-			// are no longer tracked by IsOpen or NumOpenDevices.
-			m_ftHandleOpenList = new ArrayList();
+			// The first instance makes the static list, and later ones share it, so handles
+			// recorded by earlier instances stay tracked by IsOpen and NumOpenDevices.
+			if (m_ftHandleOpenList == null)
+				m_ftHandleOpenList = new ArrayList();
 		}
 	
 		~FTDI232Driver()
 		{
-			//Close any open FTDI handles
-			while(m_ftHandleOpenList.Count>0)
+			//Close this instance's FTDI handle, if it is open; other instances keep theirs
+			while(m_ftHandleOpenList.Contains(m_ftHandle))
 			{
 				SetReadThread(false, 0);
-                FT_Close((uint) m_ftHandleOpenList[0]);
-                m_ftHandleOpenList.RemoveAt(0);
+                FT_Close(m_ftHandle);
+                m_ftHandleOpenList.Remove(m_ftHandle);
 			}
 		}
 
@@ -507,9 +508,9 @@ namespace Seldevio.FTDI232
 			}
 			
 			ASCIIEncoding encoding = new ASCIIEncoding();
-			// The string is passed as a raw pointer with no terminator appended, because ASCII
-			// GetBytes adds none. Characters outside ASCII are encoded as '?'.
-			byte[] devDetailsArr = encoding.GetBytes(devDetails);
+			// The string is passed as a raw pointer, so the NUL terminator that the driver reads up
+			// to is appended. Characters outside ASCII are encoded as '?'.
+			byte[] devDetailsArr = encoding.GetBytes(devDetails + '\0');
 			
 			fixed(byte* pbDevDetails = devDetailsArr)
 			{
@@ -1046,12 +1047,15 @@ namespace Seldevio.FTDI232
 
 				    // This flag and m_readThreadWaiting form a handshake with ReadString and
 				    // ReadBytes. The reader sets waiting and spins until operational is false.
-				    // This thread announces itself and then yields while a reader is active, so
-				    // only one side moves the queue indices at a time.
+				    // This thread announces itself and then yields while a reader is active,
+				    // clearing its flag while it waits so that the reader can go on, so only one
+				    // side moves the queue indices at a time.
 				    m_readThreadOperational = true;
 				    while (m_readThreadWaiting)
 				    {
+				        m_readThreadOperational = false;
 				        Thread.Sleep(10);
+				        m_readThreadOperational = true;
 				    }
 					
 					if ((bytesToRead=NumberBytes())>0)
@@ -1073,11 +1077,13 @@ namespace Seldevio.FTDI232
 								// The queue is full when advancing the write index would make it
 								// equal the read index. The write index is rolled back, so one
 								// slot always stays empty and full is never mistaken for empty.
-								// The remaining bytes of this transfer are dropped.
+								// The remaining bytes of this transfer are dropped, and only the
+								// bytes queued are reported.
 								if (m_queueWriteIndex==m_queueReadIndex) 
 								{
 									m_queueWriteIndex = writeIndex;
 									bQueueOverflow = true;
+									bytesRead = (uint) ii;
 									break;
 								}
 							}
