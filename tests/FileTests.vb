@@ -78,6 +78,65 @@ Public Class FileTests
         File.Delete(saved)
     End Sub
 
+    Private Shared Function Reread(ByVal saved As String) As FileManager
+        Dim manager As New FileManager(MY_DATA_FORMAT)
+        manager.DataFormat = FileManager.DataFormats.Binary
+        Assert.True(manager.ReadData(saved))
+        Return manager
+    End Function
+
+    <Fact>
+    Public Sub AFileOfEachParameterTypeOrOfHeadersAloneReopensAsWritten()
+        Dim saved As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") & ".sct")
+        Dim manager As New FileManager(MY_DATA_FORMAT)
+        manager.DataFormat = FileManager.DataFormats.Binary
+        manager.AddCustomFileString(HEADER_FILE_SUITNUMBER, "S-7")
+        Using answers As New ModalAnswers(DialogResult.OK)
+            ' No parameter set and no data store yet.
+            Assert.True(manager.WriteXML(saved, 3))
+            Assert.Equal("S-7", Reread(saved).GetCustomFileString(HEADER_FILE_SUITNUMBER))
+
+            Dim types As Parameter.DataTypes() = {Parameter.DataTypes.Single, Parameter.DataTypes.Int32, Parameter.DataTypes.Int64, Parameter.DataTypes.String}
+            Dim rows As Object()() = {New Object() {1650.0F, 42, 7000000000L, "seam"}, New Object() {1640.5F, -3, 1L, "left sleeve"}}
+            Dim parameters As New ParameterSet(SUIT_PARAMETER_SET)
+            Dim store As New DataStore(SUIT_DATASTORE)
+            For Each type As Parameter.DataTypes In types
+                Dim added As New Parameter(type.ToString, type)
+                parameters.AddParameter(added)
+                store.AddParameter(added)
+            Next
+            For Each row As Object() In rows
+                store.CreateNewRow()
+                For i As Integer = 0 To types.Length - 1
+                    parameters.GetParameter(i).Value = row(i)
+                    store.SetValue(parameters.GetParameter(i))
+                Next
+                store.CommitDataRow()
+            Next
+            manager.ParameterSet = parameters
+            manager.DataStore = store
+            Assert.True(manager.WriteXML(saved, 3))
+
+            Dim reopened As FileManager = Reread(saved)
+            For r As Integer = 0 To rows.Length - 1
+                For i As Integer = 0 To types.Length - 1
+                    Assert.Equal(rows(r)(i), reopened.DataStore.GetValue(reopened.ParameterSet.GetParameter(i), r))
+                Next
+            Next
+            Assert.Empty(answers.Seen)
+        End Using
+        File.Delete(saved)
+    End Sub
+
+    <Fact>
+    Public Sub AFileThatCannotBeWrittenIsReported()
+        Dim manager As New FileManager(MY_DATA_FORMAT)
+        Using answers As New ModalAnswers(DialogResult.OK)
+            Assert.False(manager.WriteXML(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"), "S-8.sct"), 3))
+            Assert.Single(answers.Seen)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub AFileAlteredAfterSavingIsRefusedAndItsWindowCloses()
         UseTester(testers:=0)
@@ -124,12 +183,17 @@ Public Class FileTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub AMalformedLegacyFileGivesAMessageAndItsWindowCloses()
+    ''' <summary>
+    ''' One file lacks the divider after its suit line, the other ends in its notes.
+    ''' </summary>
+    <Theory>
+    <InlineData("malformed.mon")>
+    <InlineData("unfinished.mon")>
+    Public Sub AMalformedLegacyFileGivesAMessageAndItsWindowCloses(ByVal name As String)
         UseTester(testers:=0)
         Using main As New MainForm({}), answers As New ModalAnswers(DialogResult.OK)
             main.Show()
-            OpenInWindow(main, Path.Combine(Data, "malformed.mon"))
+            OpenInWindow(main, Path.Combine(Data, name))
             Assert.True(PumpUntil(Function() main.MdiChildren.Length = 0, 5))
             Assert.Equal({" The file could not be read (the divider line is missing)"}, answers.Seen)
         End Using

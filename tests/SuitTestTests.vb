@@ -78,9 +78,14 @@ Public Class SuitTestTests
             Assert.Equal(0, DrawnCount(display))
             Assert.Equal(117, CType(GetPrivate(display, "statusPanelStart"), StatusBarPanel).Width)
 
-            ' Started again, then closed during the test: the question is answered OK.
+            ' Started again, then closed during the test: Cancel leaves the test running, OK ends it.
             ClickPanel(display, "statusPanelStart")
             Assert.True(PumpUntil(Function() DrawnCount(display) > 0, 30))
+            Using answers As New ModalAnswers(DialogResult.Cancel)
+                display.Close()
+            End Using
+            Dim drawn As Integer = DrawnCount(display)
+            Assert.True(PumpUntil(Function() DrawnCount(display) > drawn + 2, 10))
             Using answers As New ModalAnswers(DialogResult.OK)
                 display.Close()
                 Assert.Single(answers.Seen)

@@ -295,6 +295,11 @@ Public Class DisplayForm
 
         End If
 
+        'A cancelled close leaves the test, its channel and its handlers as they are.
+        If E.Cancel Then
+            Exit Sub
+        End If
+
         'Release the driver.
         RemoveHandler driver.adviseDriverError, AddressOf Me.OnDriverError
         ' A new-test window releases its channel and then aborts it. A window that shows a saved
@@ -636,8 +641,9 @@ Public Class DisplayForm
         m_startingTest = False
         m_CreateNewFile = False
 
-        'Set the form text
-        SetFormText(SUIT_TEST_ABORTED_TITLE & GetSuitDescriptor() & " - " & m_FileName)
+        'Set the form text. The channel is read now, before the tester is closed below.
+        Dim abortedTitle As String = SUIT_TEST_ABORTED_TITLE & GetSuitDescriptor() & " - " & m_FileName
+        SetFormText(abortedTitle)
 
         'Modify the status bar to reflect the change.
         SetStatusWidth(StatusBarPanels.controlPanelStart, 117)
@@ -656,8 +662,8 @@ Public Class DisplayForm
         CType(m_MainParentForm, MainForm).UpdateMenus()
 
 
-        'Set the form title back to the original.
-        SetFormText(PRODUCT_NAME)
+        'The title keeps the abort notice, channel and file name.
+        SetFormText(abortedTitle)
 
         ' The message box is modal, so it runs only after the form state and menus have been
         ' updated.

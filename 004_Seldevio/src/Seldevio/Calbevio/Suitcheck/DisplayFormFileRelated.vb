@@ -68,8 +68,10 @@ Partial Public Class DisplayForm
         m_file.DataStore = ds
 
 
-        'Save to file
-        m_file.WriteXML(m_FilePath & "\" & m_FileName, 3)
+        'Save to file; a file that could not be written is not marked as saved.
+        If Not m_file.WriteXML(m_FilePath & "\" & m_FileName, 3) Then
+            Exit Sub
+        End If
         ' Marks the data as saved so that OnClosing does not write it a second time.
         m_CloseDown = True
 
@@ -244,6 +246,10 @@ Partial Public Class DisplayForm
 
             While lineRead <> "-"
 
+                ' A file that ends before the divider after the notes lacks that divider.
+                If lineRead Is Nothing Then
+                    Throw New Exception(FILE_DATA_DIVIDER_NOT_FOUND)
+                End If
 
                 m_notes.Add(lineRead)
 
@@ -432,8 +438,8 @@ Partial Public Class DisplayForm
             notesForm.Notes = ""
             notesForm.Enabled = False
 
-            ' Each header read in this branch must be present and parse, or an exception leaves
-            ' LoadFile.
+            ' Each number or date read in this branch must be present and parse, or an exception
+            ' leaves LoadFile. A missing text header reads as empty.
             Dim count As Integer = CInt(Int32.Parse(m_file.GetCustomFileString(HEADER_FILE_NUMLINES)))
             m_SuitNumber = m_file.GetCustomFileString(HEADER_FILE_SUITNUMBER)
             Dim ctr As Integer = 0
@@ -497,6 +503,7 @@ Partial Public Class DisplayForm
                     ' If the dialog is cancelled, the default standard is used.
                     suitTesterTestParams.StandardName = STANDARD_DEFAULT
                 End If
+                askWhichStdForm.Dispose()
             End If
 
             'Regenerate the notes

@@ -356,10 +356,27 @@ Namespace Seldevio.Calbevio.Suitcheck
           Case "Int64"
             ByteCount += Marshal.SizeOf(CObj(l))
           Case "String"
-            ByteCount += Marshal.SizeOf(CObj(s))
+            ' Strings are written with their length in front, so a row has no fixed size: the
+            ' block is all that follows the XML.
+            Return CInt(mFileStream.Length - BinaryDataStart())
         End Select
       Next
       Return ByteCount * mNumReadings
+    End Function
+
+    ''' <summary>
+    ''' The binary block starts after the closing tag of the XML and the line end written after it.
+    ''' </summary>
+    Private Function BinaryDataStart() As Long
+      Dim bytes(CInt(mFileStream.Length) - 1) As Byte
+      mFileStream.Seek(0, SeekOrigin.Begin)
+      mFileStream.Read(bytes, 0, bytes.Length)
+      ' One character a byte, so a character's index is its offset in the file.
+      Dim text As String = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(bytes)
+      Dim start As Integer = text.IndexOf("</" & mFileHashString & ">") + mFileHashString.Length + 3
+      If start < text.Length AndAlso text(start) = ControlChars.Cr Then start += 1
+      If start < text.Length AndAlso text(start) = ControlChars.Lf Then start += 1
+      Return start
     End Function
 #End Region
 
@@ -371,8 +388,9 @@ Namespace Seldevio.Calbevio.Suitcheck
     ''' saved.</param>
     ''' <param name="FileVersion">The current file version according to
     ''' the file type.</param>
-    Public Sub WriteXML(ByVal FileName As String, ByVal FileVersion As Integer)
-      Dim FSStream As Stream
+    ''' <returns>True when the file was written; an error is shown and gives False.</returns>
+    Public Function WriteXML(ByVal FileName As String, ByVal FileVersion As Integer) As Boolean
+      Dim FSStream As Stream = Nothing
       Dim NewCreateDate As DateTime
       Dim XMLWriter As XmlTextWriter = Nothing
       Dim ser As Xml.Serialization.XmlSerializer
@@ -380,7 +398,6 @@ Namespace Seldevio.Calbevio.Suitcheck
 
       RaiseProgress(0)
       mFileVersion = FileVersion
-      FSStream = File.Open(FileName, FileMode.Create, FileAccess.ReadWrite, FileShare.None)
 
       'get current date time
       NewCreateDate = DateTime.Now
@@ -391,6 +408,8 @@ Namespace Seldevio.Calbevio.Suitcheck
       mModifiedDate = NewCreateDate
 
       Try
+        FSStream = File.Open(FileName, FileMode.Create, FileAccess.ReadWrite, FileShare.None)
+
         'Create a parameter serialiser
         ser = New Xml.Serialization.XmlSerializer(GetType(Parameter))
 
@@ -419,9 +438,11 @@ Namespace Seldevio.Calbevio.Suitcheck
 
         RaiseProgress(4)
         XMLWriter.WriteStartElement("HashString")
-        For i = 0 To mParameterSet.NumberOfParameters - 1
-          mParameterSet.GetParameter(i).Value = GetInitialValue(mParameterSet.GetParameter(i))
-        Next
+        If Not mParameterSet Is Nothing Then
+          For i = 0 To mParameterSet.NumberOfParameters - 1
+            mParameterSet.GetParameter(i).Value = GetInitialValue(mParameterSet.GetParameter(i))
+          Next
+        End If
         AddHashToXMLWriter(XMLWriter)
         XMLWriter.WriteEndElement()
 
@@ -466,20 +487,22 @@ Namespace Seldevio.Calbevio.Suitcheck
 
         XMLWriter.Flush()
         If mDataFormat = DataFormats.Binary Then
-          If mDataStore.NumReadings > 0 Then
+          If Not mDataStore Is Nothing AndAlso mDataStore.NumReadings > 0 Then
             WriteBinaryDataStore(FSStream)
           End If
         End If
+        Return True
 
       Catch excp As Exception
         MessageBox.Show(excp.Message)
+        Return False
       Finally
         If Not FSStream Is Nothing Then
           FSStream.Close()
         End If
         RaiseProgress(0)
       End Try
-    End Sub
+    End Function
 
     Private Sub WriteDataStore(ByVal XMLWriter As XmlTextWriter)
       If Not mDataStore Is Nothing Then
@@ -567,7 +590,9 @@ Namespace Seldevio.Calbevio.Suitcheck
       If Name.IndexOf(" ") > -1 Then
         Throw New ArgumentException("Name contains spaces - not allowed in File Hash string")
       End If
-      value = DirectCast(mHashHeaderString.GetByIndex(mHashHeaderString.IndexOfKey(Name)), String)
+      If mHashHeaderString.ContainsKey(Name) Then
+        value = DirectCast(mHashHeaderString.GetByIndex(mHashHeaderString.IndexOfKey(Name)), String)
+      End If
       Return value
     End Function
 #End Region
@@ -610,7 +635,7 @@ Namespace Seldevio.Calbevio.Suitcheck
           Dim j As Integer
           For j = 0 To mDataStore.NumReadings - 1
             For i = 0 To mParameterSet.NumberOfParameters - 1
-              str = str & DirectCast(mDataStore.GetValue(mParameterSet.GetParameter(i), j), Single).ToString(mCultureInfo)
+              str = str & Convert.ToString(mDataStore.GetValue(mParameterSet.GetParameter(i), j), mCultureInfo)
             Next
           Next
         End If
