@@ -184,6 +184,15 @@ Public Class FileTests
     End Sub
 
     ''' <summary>
+    ''' The suit number and unit name of a legacy file are cut out of their line by these.
+    ''' </summary>
+    <Fact>
+    Public Sub ALegacyNameWithoutItsSeparatorIsKeptWhole()
+        Assert.Equal("A123", StringHelperClass.TrimStartOfStr("A123", PREFIX_SUIT_TEST_DESCRIP, True))
+        Assert.Equal("Suitcheck 2", StringHelperClass.TrimEndOfStr("Suitcheck 2", ")", True))
+    End Sub
+
+    ''' <summary>
     ''' One file lacks the divider after its suit line, the other ends in its notes.
     ''' </summary>
     <Theory>

@@ -22,6 +22,21 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub TheSplashClosesAfterAPeriodThatIsNoMultipleOfFifty()
+        UseTester(testers:=0)
+        ' In calibration mode the splash leaves the tester alone.
+        Using main As New MainForm({MainForm.CALIBRATE_SWITCH}), answers As New ModalAnswers(DialogResult.OK)
+            Dim splash As New AboutForm(main)
+            splash.showPeriod = 1030
+            splash.Show()
+            ' Raised by a window manager when the splash gets the focus.
+            CallPrivate(splash, "AboutForm_Activated", splash, EventArgs.Empty)
+            Assert.True(PumpUntil(Function() splash.IsDisposed, 10))
+            Assert.Empty(answers.Seen)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub StartWithoutTesterSaysSo()
         UseTester(testers:=0)
         Using main As New MainForm(New String() {}), answers As New ModalAnswers(DialogResult.OK)

@@ -1,3 +1,4 @@
+Imports System.Drawing
 Imports System.IO
 
 ''' <summary>
@@ -62,6 +63,35 @@ Public Class SuitTestTests
             Assert.Empty(answers.Seen)
         End Using
         File.Delete(testFile)
+    End Sub
+
+    ''' <summary>
+    ''' Puts the mouse on a point of the notes box and raises the box's mouse event there.
+    ''' </summary>
+    Private Shared Sub MouseAt(ByVal notes As NotesBox, ByVal x As Integer, ByVal y As Integer, ByVal handler As String)
+        Cursor.Position = notes.PointToScreen(New Point(x, y))
+        CallPrivate(notes, handler, New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
+    End Sub
+
+    <Fact>
+    Public Sub TheNotesBoxGrowsWhenItsBottomEdgeIsDraggedDown()
+        UseTester(testers:=0)
+        Dim saved As String = FileTests.SaveTestFile(3, "S-9", {1650.0F}, {})
+        Using main As New MainForm({})
+            main.Show()
+            Dim notes As NotesBox = CType(GetPrivate(FileTests.OpenInWindow(main, saved), "notesForm"), NotesBox)
+            ' A click on the pin, drawn at the right of the header, unpins the box.
+            Cursor.Position = notes.PointToScreen(New Point(CType(GetPrivate(notes, "rHeader"), Rectangle).Width - 9, 9))
+            CallPrivate(notes, "OnClick", EventArgs.Empty)
+            Dim height As Integer = notes.Height
+            Dim x As Integer = notes.Width \ 2
+            MouseAt(notes, x, height - 1, "OnMouseMove")
+            MouseAt(notes, x, height - 1, "OnMouseDown")
+            MouseAt(notes, x, height + 19, "OnMouseMove")
+            MouseAt(notes, x, height + 19, "OnMouseUp")
+            Assert.Equal(height + 20, notes.Height)
+        End Using
+        File.Delete(saved)
     End Sub
 
     <Fact>

@@ -92,9 +92,10 @@ Public Class AboutForm
             workThread.Start()
         End If
 
-        progressBar.Value += showPeriod \ 50
+        ' The last step stops at Maximum, so the form closes once the steps reach it whatever the
+        ' period: 5000 takes 50 steps of 100, 1030 takes 52 steps of 20.
+        progressBar.Value = Math.Min(progressBar.Value + showPeriod \ 50, progressBar.Maximum)
 
-        ' Closing needs Value to land exactly on Maximum, as 5000 does after 50 steps of 100.
         If progressBar.Value = progressBar.Maximum Then
             timer.Enabled = False
             Me.Close()

@@ -675,12 +675,14 @@ Public Class Graph
         point1 = New System.Drawing.Point(_plotArea.Left, _plotArea.Bottom)
         point2 = New System.Drawing.Point(_plotArea.Right, _plotArea.Bottom)
         g.DrawLine(pen, point1, point2)
+        pen.Dispose()
 
         ' Next the vertical line to the left
         pen = New System.Drawing.Pen(_leftMarginColor)
         point1 = New System.Drawing.Point(_plotArea.Left, _plotArea.Top)
         point2 = New System.Drawing.Point(_plotArea.Left, _plotArea.Bottom)
         g.DrawLine(pen, point1, point2)
+        pen.Dispose()
     End Sub
 
     ''' <summary>
@@ -709,6 +711,7 @@ Public Class Graph
             point2 = New System.Drawing.Point(_plotArea.Right, _plotArea.Top + CInt(Fix(position)))
             g.DrawLine(pen, point1, point2)
         Next
+        pen.Dispose()
 
     End Sub
 
@@ -805,6 +808,7 @@ Public Class Graph
                     fromPoint.Y = toPoint.Y
                     fromPoint.X = toPoint.X
                 Next
+                pen.Dispose()
             End If
         End If
     End Sub
@@ -831,6 +835,7 @@ Public Class Graph
             toPoint.Y = fromPoint.Y
             toPoint.X = _plotArea.Right
             g.DrawLine(pen, fromPoint, toPoint)
+            pen.Dispose()
         End If
     End Sub
 

@@ -11,9 +11,10 @@ Public Class HelpHelper
 	Public Shared Sub ShowHelpTopicId(ByVal sender As Object, ByVal TopicId As Integer)
 		' Obtain applications start up path
 		Dim help_file As String = System.Windows.Forms.Application.StartupPath + "\" & HELP_CHM
-		' The message does not stop the ShowHelp call below.
+		' Without the file, the message is all that is shown.
 		If Not File.Exists(help_file) Then
 			MessageBox.Show("Could not find CHM file")
+			Exit Sub
 		End If
 		' The sender must be a Control or Nothing, or the cast throws.
 		System.Windows.Forms.Help.ShowHelp(CType(sender, Control), help_file, HelpNavigator.TopicId, TopicId.ToString())
@@ -24,6 +25,7 @@ Public Class HelpHelper
         Dim help_file As String = System.Windows.Forms.Application.StartupPath + "\SuitTester.chm"
 		If Not File.Exists(help_file) Then
 			MessageBox.Show("Could not find CHM file")
+			Exit Sub
 		End If
 		Help.ShowHelp(CType(sender, Control), help_file, HelpNavigator.TableOfContents)
 	End Sub
@@ -33,6 +35,7 @@ Public Class HelpHelper
 		Dim help_file As String = System.Windows.Forms.Application.StartupPath + "\" & HELP_CHM
 		If Not File.Exists(help_file) Then
 			MessageBox.Show("Could not find CHM file")
+			Exit Sub
 		End If
 		System.Windows.Forms.Help.ShowHelpIndex(CType(sender, Control), help_file)
 	End Sub
@@ -42,6 +45,7 @@ Public Class HelpHelper
 		Dim help_file As String = System.Windows.Forms.Application.StartupPath + "\" & HELP_CHM
 		If Not File.Exists(help_file) Then
 			MessageBox.Show("Could not find CHM file")
+			Exit Sub
 		End If
 		' Opens the search tab with SearchStr.
 		System.Windows.Forms.Help.ShowHelp(CType(sender, Control), help_file, HelpNavigator.Find, SearchStr)

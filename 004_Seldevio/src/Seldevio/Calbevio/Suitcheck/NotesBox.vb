@@ -88,6 +88,9 @@ Public Class NotesBox
         brHeader.Dispose()
         brBody.Dispose()
         brFont.Dispose()
+        pnFrame.Dispose()
+        pinButton.Dispose()
+        unpinButton.Dispose()
 
     End Sub
 
@@ -171,7 +174,8 @@ Public Class NotesBox
 
         ElseIf isDraggingH Then
 
-            Dim nHeight As Integer = rheight + ptStart.Y - ptEnd.Y
+            ' The top edge stays put, so the bottom edge follows the mouse: down grows the box.
+            Dim nHeight As Integer = rheight + ptEnd.Y - ptStart.Y
 
             If nHeight > minHeight AndAlso nHeight <> Me.Height Then
 
@@ -277,6 +281,8 @@ Public Class NotesBox
             g.DrawImage(pinButton, rPin)
 
         End If
+
+        ft.Dispose()
 
     End Sub
 

@@ -3,7 +3,11 @@ Public Class StringHelperClass
 	' trim everything before TrimBeforeStr
 	Public Shared Function TrimStartOfStr(ByVal CompleteStr As String, ByVal TrimBeforeStr As String, ByVal RemoveBeforeStrToo As Boolean) As String
 		' Uses the first match: ("ab:cd", ":", True) gives "cd", False gives ":cd".
+		' A string without TrimBeforeStr has nothing before it to trim.
 		Dim start As Integer = CompleteStr.IndexOf(TrimBeforeStr)
+		If start = -1 Then
+			Return CompleteStr
+		End If
 		If RemoveBeforeStrToo Then
 			start += TrimBeforeStr.Length
 		End If
@@ -11,7 +15,11 @@ Public Class StringHelperClass
 	End Function
 	' trim everything after trimAfterStr
 	Public Shared Function TrimEndOfStr(ByVal CompleteStr As String, ByVal TrimAfterStr As String, ByVal RemoveAfterStrToo As Boolean) As String
-		' ("ab:cd", ":", True) gives "ab", False gives "ab:".
+		' ("ab:cd", ":", True) gives "ab", False gives "ab:". A string without TrimAfterStr is
+		' returned whole.
+		If CompleteStr.IndexOf(TrimAfterStr) = -1 Then
+			Return CompleteStr
+		End If
 		Dim start As Integer = CompleteStr.IndexOf(TrimAfterStr) + TrimAfterStr.Length
 		If RemoveAfterStrToo Then
 			start -= TrimAfterStr.Length
