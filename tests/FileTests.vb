@@ -78,7 +78,7 @@ Public Class FileTests
         File.Delete(saved)
     End Sub
 
-    Private Shared Function Reread(ByVal saved As String) As FileManager
+    Friend Shared Function Reread(ByVal saved As String) As FileManager
         Dim manager As New FileManager(MY_DATA_FORMAT)
         manager.DataFormat = FileManager.DataFormats.Binary
         Assert.True(manager.ReadData(saved))

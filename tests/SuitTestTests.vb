@@ -52,9 +52,7 @@ Public Class SuitTestTests
             display.Close()
             main.CloseDevice()
 
-            Dim saved As New FileManager(MY_DATA_FORMAT)
-            saved.DataFormat = FileManager.DataFormats.Binary
-            Assert.True(saved.ReadData(testFile))
+            Dim saved As FileManager = FileTests.Reread(testFile)
             Assert.Equal(passed.ToString, saved.GetCustomFileString(HEADER_FILE_RESULT))
             Assert.Equal("2", saved.GetCustomFileString(HEADER_FILE_NUMLINES))
             Assert.Equal("Second line", saved.GetCustomFileString(HEADER_FILE_USERLINEPREFIX & "1"))

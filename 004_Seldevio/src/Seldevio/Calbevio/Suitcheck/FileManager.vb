@@ -343,7 +343,6 @@ Namespace Seldevio.Calbevio.Suitcheck
       Dim f As Single = 0
       Dim ii As Integer = 0
       Dim l As Long = 0
-      Dim s As String = ""
       Dim ByteCount As Integer = 0
 
       For i = 0 To mParameterSet.NumberOfParameters - 1

@@ -17,10 +17,11 @@ Public Class StringHelperClass
 	Public Shared Function TrimEndOfStr(ByVal CompleteStr As String, ByVal TrimAfterStr As String, ByVal RemoveAfterStrToo As Boolean) As String
 		' ("ab:cd", ":", True) gives "ab", False gives "ab:". A string without TrimAfterStr is
 		' returned whole.
-		If CompleteStr.IndexOf(TrimAfterStr) = -1 Then
+		Dim start As Integer = CompleteStr.IndexOf(TrimAfterStr)
+		If start = -1 Then
 			Return CompleteStr
 		End If
-		Dim start As Integer = CompleteStr.IndexOf(TrimAfterStr) + TrimAfterStr.Length
+		start += TrimAfterStr.Length
 		If RemoveAfterStrToo Then
 			start -= TrimAfterStr.Length
 		End If
