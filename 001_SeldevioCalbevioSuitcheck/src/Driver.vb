@@ -28,15 +28,15 @@ Public Class Driver
         Private Const STR_CALL_ABORT_CH_B_TEST As String = "Timer: abort channel B"
         Private Const STR_RETURNED_FROM_CHA As String = "Timer: returned from channel A"
         Private Const STR_RETURNED_FROM_CHB As String = "Timer: returned from channel B"
-        Private Const STR_RETURNED_FROM_TEST_CH_A As String = "Timer: returned from abort channel A"
-        Private Const STR_RETURNED_FROM_TEST_CH_B As String = "Timer: returned from abort channel B"
+        Private Const STR_RETURNED_FROM_ABORT_CH_A As String = "Timer: returned from abort channel A"
+        Private Const STR_RETURNED_FROM_ABORT_CH_B As String = "Timer: returned from abort channel B"
         Private Const STR_RETURNED_FROM_START_CH_A As String = "Timer: returned from start channel A"
         Private Const STR_RETURNED_FROM_START_CH_B As String = "Timer: returned from start channel B"
-        Private Const STR_CALL_GET_ABORT_MODE_CH_A As String = "Timer: read mode channel A"
-        Private Const STR_CALL_GET_ABORT_MODE_CH_B As String = "Timer: read mode channel B"
-        Private Const STR_RETURNED_FROM_ABORT_CH_A As String = "Timer: returned from mode channel A"
-        Private Const STR_RETURNED_FROM_ABORT_CH_B As String = "Timer: returned from mode channel B"
-        Private Const STR_TIMER_CALL_GETMODE_CH_B As String = "Timer: seconds tick"
+        Private Const STR_CALL_GET_MODE_CH_A As String = "Timer: read mode channel A"
+        Private Const STR_CALL_GET_MODE_CH_B As String = "Timer: read mode channel B"
+        Private Const STR_RETURNED_FROM_MODE_CH_A As String = "Timer: returned from mode channel A"
+        Private Const STR_RETURNED_FROM_MODE_CH_B As String = "Timer: returned from mode channel B"
+        Private Const STR_TIMER_SECONDS_TICK As String = "Timer: seconds tick"
         ' FTDI Commands
         Private Enum COMMANDS As Integer
             ''' <summary>
@@ -74,8 +74,8 @@ Public Class Driver
         End Enum
 
         ''' <summary>
-        ''' Used both as the fixed wait after sending, in milliseconds, and as the minimum receive
-        ''' buffer size in GetData.
+        ''' Used as the fixed wait after sending and as the further wait for the reply, in
+        ''' milliseconds, and as the minimum receive buffer size in GetData.
         ''' </summary>
         Private Const INT_USB_DELAY As Integer = 50
         ''' <summary>
@@ -188,7 +188,7 @@ Public Class Driver
         ''' Time of the last received data or test start. The timer reports data loss 30 seconds
         ''' after it.
         ''' </summary>
-        Private ftdiReentCheck As System.DateTime
+        Private lastDataTime As System.DateTime
         ''' <summary>
         ''' Last mode read for each channel, returned by asynchronous GetMode calls while tests run.
         ''' </summary>
@@ -197,12 +197,12 @@ Public Class Driver
         ''' <summary>
         ''' Set by asynchronous GetMode. The timer then reads the mode and clears the flag.
         ''' </summary>
-        Private m_abortInProgressA As Boolean
-        Private m_abortInProgressB As Boolean
+        Private m_modeReadPendingA As Boolean
+        Private m_modeReadPendingB As Boolean
         ''' <summary>
         ''' Counts 100 ms ticks toward the once-a-second tick.
         ''' </summary>
-        Private abortCountB As Integer
+        Private secondsTickCount As Integer
 
 #Region "Public Functions"
 
@@ -243,7 +243,7 @@ Public Class Driver
             If (ftdiDriver.NumInBytes >= 1) AndAlso (adviseTimerTickEvent IsNot Nothing) Then
                 ftdiDriver.PurgeIO(FTDI232Driver.PURGE.PURGE_BOTH)
                 ' Rearms the 30-second check below. Only received data and test starts rearm it.
-                ftdiReentCheck = DateTime.Now
+                lastDataTime = DateTime.Now
                 RaiseEvent adviseTimerTick(Me)
             ElseIf ftdiDriver.IsError() Then
                 RaiseEvent adviseDriverError(Me, STR_FTDI_ERROR)
@@ -251,7 +251,7 @@ Public Class Driver
 
             ' While polling is active, data loss is reported on every tick until data arrives
             ' again.
-            If (DateTime.Now > ftdiReentCheck.AddSeconds(30)) Then
+            If (DateTime.Now > lastDataTime.AddSeconds(30)) Then
                 RaiseEvent adviseDriverError(Me, STR_FTDI_DATA_LOSS)
             End If
             ftdiBusy = False
@@ -283,7 +283,7 @@ Public Class Driver
                 ' command.
                 Console.WriteLine(STR_CALL_ABORT_CH_A_TEST)
                 DoAbortTest(0)
-                Console.WriteLine(STR_RETURNED_FROM_TEST_CH_A)
+                Console.WriteLine(STR_RETURNED_FROM_ABORT_CH_A)
                 m_startTimerA = False
                 Console.WriteLine(STR_CALL_START_TEST_CH_A)
                 DoStartTestChannel(0)
@@ -293,27 +293,27 @@ Public Class Driver
             ElseIf (m_startTimerB = True) Then
                 Console.WriteLine(STR_CALL_ABORT_CH_B_TEST)
                 DoAbortTest(1)
-                Console.WriteLine(STR_RETURNED_FROM_TEST_CH_B)
+                Console.WriteLine(STR_RETURNED_FROM_ABORT_CH_B)
                 m_startTimerB = False
                 Console.WriteLine(STR_CALL_START_TEST_CH_B)
                 DoStartTestChannel(1)
                 Console.WriteLine(STR_RETURNED_FROM_START_CH_B)
                 ftdiBusy = False
                 Exit Sub
-            ElseIf (m_abortInProgressA = True) Then
+            ElseIf (m_modeReadPendingA = True) Then
                 ' Completes an asynchronous GetMode call. The mode is read synchronously and
                 ' cached, and the next asynchronous call returns it.
-                m_abortInProgressA = False
-                Console.WriteLine(STR_CALL_GET_ABORT_MODE_CH_A)
+                m_modeReadPendingA = False
+                Console.WriteLine(STR_CALL_GET_MODE_CH_A)
                 m_modeA = GetMode(0, False)
-                Console.WriteLine(STR_RETURNED_FROM_ABORT_CH_A)
+                Console.WriteLine(STR_RETURNED_FROM_MODE_CH_A)
                 ftdiBusy = False
                 Exit Sub
-            ElseIf (m_abortInProgressB = True) Then
-                m_abortInProgressB = False
-                Console.WriteLine(STR_CALL_GET_ABORT_MODE_CH_B)
+            ElseIf (m_modeReadPendingB = True) Then
+                m_modeReadPendingB = False
+                Console.WriteLine(STR_CALL_GET_MODE_CH_B)
                 m_modeB = GetMode(1, False)
-                Console.WriteLine(STR_RETURNED_FROM_ABORT_CH_B)
+                Console.WriteLine(STR_RETURNED_FROM_MODE_CH_B)
                 ftdiBusy = False
                 Exit Sub
             End If
@@ -324,10 +324,10 @@ Public Class Driver
         If (adviseTimerSecondsTickEvent IsNot Nothing) Then
             If ((testChannel(0) = False And m_numChannels = 1) Or _
             (testChannel(0) = False And testChannel(1) = False)) Then
-                abortCountB = abortCountB + 1
-                If (abortCountB = 10) Then
-                    abortCountB = 0
-                    Console.WriteLine(STR_TIMER_CALL_GETMODE_CH_B)
+                secondsTickCount = secondsTickCount + 1
+                If (secondsTickCount = 10) Then
+                    secondsTickCount = 0
+                    Console.WriteLine(STR_TIMER_SECONDS_TICK)
                     RaiseEvent adviseTimerSecondsTick(Me)
                 End If
             End If
@@ -432,7 +432,6 @@ Public Class Driver
         Dim pressure As Integer = -1
         Dim shift As Integer = 1
         Dim fraction As Integer = 0
-        Dim fltDecimalPlaces As Single
         Dim dataString As String = ""
         Dim returnBytes(2) As Byte
 
@@ -451,8 +450,7 @@ Public Class Driver
                 shift *= 10
             Next loop1
         End If
-        fltDecimalPlaces = pressure + CSng(fraction) / CSng(shift)
-        ReadPressure = fltDecimalPlaces
+        ReadPressure = pressure + CSng(fraction) / CSng(shift)
     End Function
 
     Public Function ReadCurrentStabilisationSeconds(ByVal channel As Integer) As Integer
@@ -485,16 +483,16 @@ Public Class Driver
     Public Function DoSetCalDate(ByVal newDate As DateTime) As Boolean
         ' Used for setting the calibration date
         ' NOTE: setdate will cause a write to the flash
-        Dim myCulture As CultureInfo = New CultureInfo("en-GB", True)
+        Dim myCulture As CultureInfo = New CultureInfo(STR_CONVERSION_CULTUREINFO, True)
         Dim LRB(1) As Byte
-        Dim csvString As String
+        Dim dataString As String
         Dim retData As Boolean = False
 
         ' Sent as seven characters: two-digit day, three-letter English month abbreviation and
         ' two-digit year.
-        csvString = newDate.ToString("ddMMMyy", myCulture)
+        dataString = newDate.ToString("ddMMMyy", myCulture)
         If (GetData(2, 2, COMMANDS.CMD_SET_CAL_DATE, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = (LRB(1) = 1)
         End If
         ' A reply byte of 1 means the tester accepted the value; the cached configuration is then
@@ -510,15 +508,15 @@ Public Class Driver
         ' Used for setting the serial number of the device
         ' NOTE: this will cause a write to the flash
         Dim LRB(1) As Byte
-        Dim csvString As String = ""
+        Dim dataString As String = ""
         Dim retData As Boolean = False
 
         ' Sent as two bytes, high byte first, so only the low 16 bits are kept. Example: 1000 (hex
         ' 03E8) goes out as 3 and then 232.
-        csvString += ChrW((newSerialNumber >> 8) And &HFF)
-        csvString += ChrW(newSerialNumber And &HFF)
+        dataString += ChrW((newSerialNumber >> 8) And &HFF)
+        dataString += ChrW(newSerialNumber And &HFF)
         If (GetData(2, 2, COMMANDS.CMD_SET_SERIAL_NUM, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = (LRB(1) = 1)
         End If
         If (retData = True) Then
@@ -598,93 +596,93 @@ Public Class Driver
                     ByVal test_deflate_pause_seconds As Integer) As Boolean
         Dim LRB(1) As Byte
         Dim retData As Boolean = False
-        Dim csvString(45) As Byte
+        Dim dataBytes(45) As Byte
         Dim loopCtr As Integer
-        Dim loopCtr2 As Integer
+        Dim writeIndex As Integer
         Dim loopMax As Integer
 
-        loopCtr2 = 0
+        writeIndex = 0
         ' Names longer than 13 characters are cut. Shorter ones are padded with zero bytes from
         ' where the copy stopped, because loopCtr continues from its value after the first loop.
         loopMax = Math.Min(name.Length, 13)
         ' Get sensible string length
         For loopCtr = 0 To loopMax - 1
-            csvString(loopCtr2) = AscW(name(loopCtr))
-            loopCtr2 += 1
+            dataBytes(writeIndex) = AscW(name(loopCtr))
+            writeIndex += 1
         Next
         For loopCtr = loopCtr To 13 - 1
-            csvString(loopCtr2) = 0
-            loopCtr2 += 1
+            dataBytes(writeIndex) = 0
+            writeIndex += 1
         Next
-        csvString(loopCtr2) = (max_graph_pa >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = max_graph_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (min_graph_pa >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = min_graph_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (max_graph_mbar >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = max_graph_mbar And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (min_graph_mbar >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = min_graph_mbar And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (max_graph_mmh2o >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = max_graph_mmh2o And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (min_graph_mmh2o >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = min_graph_mmh2o And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (max_graph_inh2o >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = max_graph_inh2o And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (min_graph_inh2o >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = min_graph_inh2o And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (limit >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = limit And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (total_samples >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = total_samples And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (fast_fill_pa >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = fast_fill_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (slow_fill_pa >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = slow_fill_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (stabilise_pa >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = stabilise_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (test_pressure_pa >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = test_pressure_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = (stabilise_time_seconds >> 8) And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = stabilise_time_seconds And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = stabilise_hysteresis_pa And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = stabilise_dwell_seconds And &HFF
-        loopCtr2 += 1
-        csvString(loopCtr2) = test_deflate_pause_seconds And &HFF
-        loopCtr2 += 1
+        dataBytes(writeIndex) = (max_graph_pa >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = max_graph_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (min_graph_pa >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = min_graph_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (max_graph_mbar >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = max_graph_mbar And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (min_graph_mbar >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = min_graph_mbar And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (max_graph_mmh2o >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = max_graph_mmh2o And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (min_graph_mmh2o >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = min_graph_mmh2o And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (max_graph_inh2o >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = max_graph_inh2o And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (min_graph_inh2o >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = min_graph_inh2o And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (limit >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = limit And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (total_samples >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = total_samples And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (fast_fill_pa >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = fast_fill_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (slow_fill_pa >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = slow_fill_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (stabilise_pa >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = stabilise_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (test_pressure_pa >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = test_pressure_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = (stabilise_time_seconds >> 8) And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = stabilise_time_seconds And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = stabilise_hysteresis_pa And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = stabilise_dwell_seconds And &HFF
+        writeIndex += 1
+        dataBytes(writeIndex) = test_deflate_pause_seconds And &HFF
+        writeIndex += 1
 
         If (GetData(2, 2, COMMANDS.CMD_SET_CUSTOM_PARAMS, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataBytes, 0) = True) Then
             ' Success also requires the first reply byte to echo this command.
             retData = (LRB(0) = COMMANDS.CMD_SET_CUSTOM_PARAMS) AndAlso (LRB(1) = 1)
         End If
@@ -705,9 +703,9 @@ Public Class Driver
                     <Out()> ByRef test_deflate_pause_seconds As Integer) As Boolean
         Dim LRB(46) As Byte
         Dim retData As Boolean = False
-        Dim csvString As String = ""
+        Dim dataString As String = ""
         Dim tempChar As Char
-        Dim tempInt As Integer
+        Dim readIndex As Integer
 
         ' set default values in case there's an error.
         name = ""
@@ -731,76 +729,76 @@ Public Class Driver
         test_deflate_pause_seconds = 0
 
         If (GetData(47, 47, COMMANDS.CMD_GET_CUSTOM_PARAMS, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = True
-            tempInt = 1 ' Skip over the first command-echo byte.
-            Dim myBool As Boolean = False
+            readIndex = 1 ' Skip over the first command-echo byte.
+            Dim nameEnded As Boolean = False
             name = ""
             ' All 13 name bytes are consumed even after a zero byte ends the name, so the numeric
             ' fields stay at fixed offsets.
             For loopCtr As Integer = 0 To 12
-                tempChar = ChrW(LRB(tempInt))
-                tempInt += 1
-                If (myBool = False) Then
+                tempChar = ChrW(LRB(readIndex))
+                readIndex += 1
+                If (nameEnded = False) Then
                     If (tempChar <> vbNullChar) Then
                         name += tempChar
                     Else
-                        myBool = True
+                        nameEnded = True
                     End If
                 End If
             Next
             ' Values are decoded unsigned, in the range 0 to 65535.
-            max_graph_pa = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            min_graph_pa = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            max_graph_mbar = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            min_graph_mbar = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            max_graph_mmh2o = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            min_graph_mmh2o = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            max_graph_inh2o = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            min_graph_inh2o = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            limit = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            total_samples = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            fast_fill_pa = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            slow_fill_pa = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            stabilise_pa = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            test_pressure_pa = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            stabilise_time_seconds = ((CInt(LRB(tempInt)) << 8) + _
-                LRB(tempInt + 1))
-            tempInt += 2
-            stabilise_hysteresis_pa = LRB(tempInt)
-            tempInt += 1
-            stabilise_dwell_seconds = LRB(tempInt)
-            tempInt += 1
-            test_deflate_pause_seconds = LRB(tempInt)
-            tempInt += 1
+            max_graph_pa = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            min_graph_pa = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            max_graph_mbar = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            min_graph_mbar = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            max_graph_mmh2o = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            min_graph_mmh2o = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            max_graph_inh2o = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            min_graph_inh2o = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            limit = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            total_samples = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            fast_fill_pa = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            slow_fill_pa = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            stabilise_pa = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            test_pressure_pa = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            stabilise_time_seconds = ((CInt(LRB(readIndex)) << 8) + _
+                LRB(readIndex + 1))
+            readIndex += 2
+            stabilise_hysteresis_pa = LRB(readIndex)
+            readIndex += 1
+            stabilise_dwell_seconds = LRB(readIndex)
+            readIndex += 1
+            test_deflate_pause_seconds = LRB(readIndex)
+            readIndex += 1
         End If
         DoGetCustomParameters = retData
     End Function
@@ -826,7 +824,6 @@ Public Class Driver
     Public Function DoStartTest(ByVal channel As Integer, ByVal startTester As Boolean) As Boolean
         If ((channel = 0) Or (channel = 1)) Then
             If (channel < m_numChannels) Then
-                Dim ftdiBool As Boolean = False
                 If (startTester = True) Then
                     If (channel = 0) Then
                         m_startTimerA = True
@@ -834,11 +831,8 @@ Public Class Driver
                         m_startTimerB = True
                     End If
                 Else
-                    ftdiBool = True
-                End If
-                If (ftdiBool = True) Then
-                    Console.WriteLine("Test Started (" + System.DateTime.Now.ToString("HH:mm:ss:ff") + ")")
-                    ftdiReentCheck = DateTime.Now
+                    Console.WriteLine("Test Started (" + System.DateTime.Now.ToString(STR_SHORT_TIME_FORMAT) + ")")
+                    lastDataTime = DateTime.Now
                     SyncLock exchangeLock
                     m_timerActive = True
                     testChannel(channel) = True
@@ -891,25 +885,25 @@ Public Class Driver
         If ((channel = 0) Or (channel = 1)) Then
             If (channel < m_numChannels) Then
                 Dim LRB(1) As Byte
-                Dim csvString As String = ""
+                Dim dataString As String = ""
                 Dim retMode As TEST_MODES = TEST_MODES.error
 
-                csvString += ChrW(channel)
+                dataString += ChrW(channel)
                 ' While any channel is under test, an asynchronous call does no I/O. It returns
                 ' the last cached mode and flags the timer to read a fresh one.
                 If (asynchronous = True) Then
                     If ((testChannel(0) Or testChannel(1)) = True) Then
                         If (channel = 0) Then
-                            m_abortInProgressA = True
+                            m_modeReadPendingA = True
                             Return m_modeA
                         Else
-                            m_abortInProgressB = True
+                            m_modeReadPendingB = True
                             Return m_modeB
                         End If
                     End If
                 End If
                     If (GetData(2, 2, COMMANDS.CMD_GET_MODE, _
-                        LRB, csvString, 0) = True) Then
+                        LRB, dataString, 0) = True) Then
                         ' The reply byte is cast straight to the enum, so a value outside
                         ' TEST_MODES passes through unchanged.
                         retMode = LRB(1)
@@ -951,18 +945,18 @@ Public Class Driver
         ' The channel is marked under test and the data-loss check rearmed only when the tester
         ' acknowledges with 1.
         Dim LRB(1) As Byte
-        Dim csvString As String = ""
+        Dim dataString As String = ""
         Dim retData As Boolean = False
 
-        csvString += ChrW(channel)
+        dataString += ChrW(channel)
         If (GetData(2, 2, COMMANDS.CMD_START_TEST, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = (LRB(1) = 1)
         End If
         If (retData = True) Then
             ' Move onto next state when tester is happy.
             Console.WriteLine(STR_TEST_STARTED + " (" + System.DateTime.Now.ToString(STR_SHORT_TIME_FORMAT) + ")")
-            ftdiReentCheck = DateTime.Now
+            lastDataTime = DateTime.Now
             SyncLock exchangeLock
             m_timerActive = True
             testChannel(channel) = True
@@ -977,12 +971,12 @@ Public Class Driver
         ' channel is under test. The return value only reports whether the tester acknowledged
         ' with 1.
         Dim LRB(1) As Byte
-        Dim csvString As String = ""
+        Dim dataString As String = ""
         Dim retData As Boolean = False
 
-        csvString += ChrW(channel)
+        dataString += ChrW(channel)
         If (GetData(2, 2, COMMANDS.CMD_ABORT, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = (LRB(1) = 1)
         End If
         Console.WriteLine(STR_TEST_ABORTED + channel.ToString)
@@ -1006,22 +1000,22 @@ Public Class Driver
         ' Sends an abort to channel 0 and then channel 1, whatever the channel count. The second
         ' abort is sent even if the first fails. Returns True only when both are acknowledged.
         Dim LRB(1) As Byte
-        Dim csvString As String
+        Dim dataString As String
         Dim loopCount As Integer
         Dim retData As Boolean = False
 
         loopCount = 0
-        csvString = ""
-        csvString += ChrW(loopCount)
+        dataString = ""
+        dataString += ChrW(loopCount)
         If (GetData(2, 2, COMMANDS.CMD_ABORT, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = (LRB(1) = 1)
         End If
         loopCount = 1
-        csvString = ""
-        csvString += ChrW(loopCount)
+        dataString = ""
+        dataString += ChrW(loopCount)
         If (GetData(2, 2, COMMANDS.CMD_ABORT, _
-            LRB, csvString, 0) = True) Then
+            LRB, dataString, 0) = True) Then
             retData = retData And (LRB(1) = 1)
         End If
         IdleEvents = retData
@@ -1041,13 +1035,13 @@ Public Class Driver
     Private Sub ActivateDataAvailable(ByVal numBytes As UInt32)
         ' A handler for adviseDataAvailable must be attached first, or this throws. While a watch
         ' is already active, further calls are ignored, even with a different size.
-        If (adviseDataAvailableEvent Is Nothing = True) Then
+        If (adviseDataAvailableEvent Is Nothing) Then
             ' If there is no handler, throw exception to advise user.
             Throw New System.Exception(EV_HNDL_NOT_DEFD)
         End If
         If (watchEventSet = False) Then
             watchEventSet = True
-            If (byteData Is Nothing = True) OrElse _
+            If (byteData Is Nothing) OrElse _
                 (byteData.Length <> numBytes) Then
                 ' The buffer is reallocated only when the size changes; the count always restarts
                 ' at zero.
@@ -1257,14 +1251,14 @@ Public Class Driver
             (startTime.AddSeconds(2) > System.DateTime.Now)
             retryCount = INT_USB_RETRY
             While (success = False) AndAlso (retryCount > 0)
-                serialTimeDiff = Date.Now - ftdiReentCheck
+                serialTimeDiff = Date.Now - lastDataTime
                 Console.WriteLine("Started sending command: " + serialTimeDiff.Milliseconds.ToString + " ms")
                 ' Send the command out, but do not wait for the function
                 ' to send the message.
                 success = True
                 retryCount = retryCount - 1
                 ' Purging here causes problems. Sometimes read failures are caused by the
-                ' fact that the receiver is getting data out of the Sunccheck.
+                ' fact that the receiver is getting data out of the Suitcheck.
                 ftdiDriver.PurgeIO(FTDI232Driver.PURGE.PURGE_RX)
                 SendCommand(cmd, dataString)
 
@@ -1280,7 +1274,7 @@ Public Class Driver
                 ' it does not, the attempt counts as failed and the command is sent again.
                 cmdStartTime = DateTime.Now
                 While (ftdiDriver.NumInBytes < minBufSize)
-                    If (DateTime.Now > cmdStartTime.AddMilliseconds(50)) Then
+                    If (DateTime.Now > cmdStartTime.AddMilliseconds(INT_USB_DELAY)) Then
                         ' Exit the loop.
                         success = False
                         Console.WriteLine("Receive command failure. Retry: " + retryCount.ToString)
@@ -1376,14 +1370,14 @@ Public Class Driver
             (startTime.AddSeconds(2) > System.DateTime.Now)
             retryCount = INT_USB_RETRY
             While (success = False) AndAlso (retryCount > 0)
-                serialTimeDiff = Date.Now - ftdiReentCheck
+                serialTimeDiff = Date.Now - lastDataTime
                 Console.WriteLine("Started sending command: " + serialTimeDiff.Milliseconds.ToString + " ms")
                 ' Send the command out, but do not wait for the function
                 ' to send the message.
                 success = True
                 retryCount = retryCount - 1
                 ' Purging here causes problems. Sometimes read failures are caused by the
-                ' fact that the receiver is getting data out of the Sunccheck.
+                ' fact that the receiver is getting data out of the Suitcheck.
                 ftdiDriver.PurgeIO(FTDI232Driver.PURGE.PURGE_RX)
                 SendCommand(cmd, dataString)
 
@@ -1394,7 +1388,7 @@ Public Class Driver
 
                 cmdStartTime = DateTime.Now
                 While (ftdiDriver.NumInBytes < minBufSize)
-                    If (DateTime.Now > cmdStartTime.AddMilliseconds(50)) Then
+                    If (DateTime.Now > cmdStartTime.AddMilliseconds(INT_USB_DELAY)) Then
                         ' Exit the loop.
                         success = False
                         Console.WriteLine("Receive command failure. Retry: " + retryCount.ToString)
@@ -1462,7 +1456,7 @@ Public Class Driver
             realDataString += ChrW(cmd)
             realDataString += dataString
             Console.WriteLine("Number of chars in output buffer before command " + ftdiDriver.NumInBytes.ToString + _
-                ": " + System.Enum.GetName(GetType(COMMANDS), cmd).ToString)
+                ": " + System.Enum.GetName(GetType(COMMANDS), cmd))
             SendCommand = ftdiDriver.WriteString(realDataString, False)
         Else
             SendCommand = False
@@ -1479,7 +1473,7 @@ Public Class Driver
                 realData(loopCtr + 1) = data(loopCtr)
             Next
             Console.WriteLine("Number of chars in output buffer before command " + ftdiDriver.NumInBytes.ToString + _
-                ": " + System.Enum.GetName(GetType(COMMANDS), cmd).ToString)
+                ": " + System.Enum.GetName(GetType(COMMANDS), cmd))
             SendCommand = ftdiDriver.WriteBytes(realData, realData.Length)
         Else
             SendCommand = False
@@ -1533,15 +1527,15 @@ Public Class Driver
         ' Get the cal date from the driver
         Dim myCulture As CultureInfo = New CultureInfo(STR_CONVERSION_CULTUREINFO, True)
         Dim LRB(7) As Byte
-        Dim csvString As String = ""
+        Dim dateString As String = ""
         Dim dateVal As Date = DateTime.MinValue
 
         If (GetData(8, 8, COMMANDS.CMD_GET_CAL_DATE, _
             LRB, "", 500) = True) Then
             For loopCtr2 As Integer = 1 To LRB.Length - 1
-                csvString += ChrW(LRB(loopCtr2))
+                dateString += ChrW(LRB(loopCtr2))
             Next
-            dateVal = Date.Parse(csvString, myCulture)
+            dateVal = Date.Parse(dateString, myCulture)
         End If
         GetCalDate = dateVal
     End Function
