@@ -89,9 +89,6 @@ Public Class DataStore
             mDataSet.Tables.Add(TABLENAME)
         End If
 
-        Dim hash As String
-        hash = Param.ParamHash
-
         ' The column type comes from Type.GetType on DataTypeString and the column name is the
         ' hash. Adding a second parameter with the same hash throws DuplicateNameException.
         Dim DataColumn As New System.Data.DataColumn(Param.ParamHash, System.Type.GetType(Param.DataTypeString))

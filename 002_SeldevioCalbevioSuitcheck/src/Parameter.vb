@@ -800,10 +800,8 @@ Public Class Parameter
     Public Shared Function GetNextHash() As String
         ' Advances the counter and then returns it, as the constructor does, so the hash is one no
         ' parameter holds yet.
-        Dim i As Integer
         mCounter = mCounter + 1
-        i = mCounter
-        Return i.ToString
+        Return mCounter.ToString
     End Function
 
     '-------------------------------------------------------------------------------
