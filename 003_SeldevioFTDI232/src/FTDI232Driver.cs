@@ -30,7 +30,7 @@ namespace Seldevio.FTDI232
 		private const ushort FT_FLOW_XON_XOFF		=	0x0400;
 		
 		private const byte FT_PURGE_RX				=	0x01; 
-		private const byte FT_PURGE_TX7				=	0x02; 
+		private const byte FT_PURGE_TX				=	0x02; 
 		
 		private const uint FT_IN_BYTES				=	0x01;
 		private const uint FT_OUT_BYTES				=	0x02;
@@ -396,11 +396,11 @@ namespace Seldevio.FTDI232
         {
             get
             {
-                uint aa;
-                uint bb;
-                uint cc;
-                GetStatus(out aa, out bb, out cc);
-                return bb;
+                uint bytesInRxQueue;
+                uint bytesInTxQueue;
+                uint eventStatus;
+                GetStatus(out bytesInRxQueue, out bytesInTxQueue, out eventStatus);
+                return bytesInTxQueue;
             }
         }
 
@@ -445,8 +445,8 @@ namespace Seldevio.FTDI232
 		/// <returns></returns>
 		unsafe public static FT_STATUS DeviceInfo(uint devNum, out string devName, DEVICE_INFO devInfo)
 		{
-			// m_numDevices starts at 0 and nothing shown changes it, so this check decides whether
-			// any index is accepted.
+			// m_numDevices is the count NumberOfDevices last found; while it is 0, no index is
+			// accepted.
 			if (m_numDevices==0)
 			{
 				throw new System.Exception("No devices enumerated");
@@ -480,9 +480,9 @@ namespace Seldevio.FTDI232
 				devName = encoding.GetString(devByteName, 0, devByteName.Length);
 				// The name ends at the first NUL. Decoding is done twice: the whole buffer is
 				// decoded once only to find that position.
-				int ptr = devName.IndexOf('\0', 0);
+				int nameLength = devName.IndexOf('\0', 0);
 				
-				devName = encoding.GetString(devByteName, 0, ptr);
+				devName = encoding.GetString(devByteName, 0, nameLength);
 				devName.TrimEnd(null);
 			}
 			
@@ -527,7 +527,7 @@ namespace Seldevio.FTDI232
 			
 			// 0xFFFFFFFF is used throughout this class as the no-handle value. An FT_OK status
 			// alone is not enough.
-			m_bOpen =  (((m_ftStatus==FT_STATUS.FT_OK) && (m_ftHandle != 0xFFFFFFFF)) ? true : false);
+			m_bOpen = (m_ftStatus==FT_STATUS.FT_OK) && (m_ftHandle != 0xFFFFFFFF);
 			
 			//Add handle to open list
 			if (m_bOpen)
@@ -570,7 +570,7 @@ namespace Seldevio.FTDI232
 		    m_ftHandleOpenList.Remove(m_ftHandle);
             m_ftHandle = 0xFFFFFFFF;
 			
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 
 		/// <summary>
@@ -597,7 +597,7 @@ namespace Seldevio.FTDI232
 			}
 			
 		    m_ftStatus = FT_SetBaudRate(m_ftHandle, (uint)baudRate);
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 
 		/// <summary>
@@ -619,17 +619,17 @@ namespace Seldevio.FTDI232
 				case PURGE.PURGE_BOTH:
 					// The PURGE enum values are 0, 1 and 2, so they are mapped to the driver's bit
 					// masks here rather than passed through directly.
-					m_ftStatus = FT_Purge(m_ftHandle, FT_PURGE_TX7 | FT_PURGE_RX);
+					m_ftStatus = FT_Purge(m_ftHandle, FT_PURGE_TX | FT_PURGE_RX);
 					break;
 				case PURGE.PURGE_RX:
 					m_ftStatus = FT_Purge(m_ftHandle, FT_PURGE_RX);
 					break;
 				case PURGE.PURGE_TX:
-					m_ftStatus = FT_Purge(m_ftHandle, FT_PURGE_TX7);
+					m_ftStatus = FT_Purge(m_ftHandle, FT_PURGE_TX);
 					break;
 			}
 			
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 
 		/// <summary>
@@ -648,7 +648,7 @@ namespace Seldevio.FTDI232
 			}
 			
 			m_ftStatus = FT_SetTimeouts(m_ftHandle, readTimeoutMS, writeTimeoutMS);
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 
 		/// <summary>
@@ -674,7 +674,7 @@ namespace Seldevio.FTDI232
                 m_ftStatus = FT_ClrDtr(m_ftHandle);
             }
 	
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 
 		/// <summary>
@@ -699,7 +699,7 @@ namespace Seldevio.FTDI232
 			{
 				m_ftStatus = FT_ClrRts(m_ftHandle);
 			}
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 
 		/// <summary>
@@ -714,7 +714,7 @@ namespace Seldevio.FTDI232
 				throw new System.Exception("Error - Device not open");
 			}
 			
-			bool bResult = false;
+			bool bResult;
 			// Power is taken from the control lines. On means RTS set and DTR clear, off means the
 			// reverse. Both calls run even if the first fails.
 			if (on)
@@ -748,7 +748,7 @@ namespace Seldevio.FTDI232
 			// No IsOpen check is made, so on a closed instance this calls the driver with
 			// 0xFFFFFFFF. The outputs are zeroed first in case the driver leaves them unset.
 			m_ftStatus = FT_GetStatus(m_ftHandle, out bytesInRxQueue, out bytesInTxQueue, out eventStatus);
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 	
 		/// <summary>
@@ -757,7 +757,7 @@ namespace Seldevio.FTDI232
 		/// <returns>True if error has ocurred.</returns>
 		public bool IsError()
 		{
-			return (m_ftStatus==FT_STATUS.FT_OK) ? false : true;
+			return m_ftStatus!=FT_STATUS.FT_OK;
 		}
 		
 		/// <summary>
@@ -766,13 +766,13 @@ namespace Seldevio.FTDI232
 		/// <returns></returns>
 		private uint NumberBytes()
 		{
-			uint aa;
-			uint bb;
-			uint cc;
+			uint bytesInRxQueue;
+			uint bytesInTxQueue;
+			uint eventStatus;
 			
-			GetStatus(out aa, out bb, out cc);
+			GetStatus(out bytesInRxQueue, out bytesInTxQueue, out eventStatus);
 			
-			return aa;
+			return bytesInRxQueue;
 		}
 		
 		/// <summary>
@@ -783,7 +783,7 @@ namespace Seldevio.FTDI232
 		{
 			m_ftStatus = FT_STATUS.FT_OTHER_ERROR;
 			m_ftStatus = FT_ResetDevice(m_ftHandle);
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 		
 		/// <summary>
@@ -819,7 +819,7 @@ namespace Seldevio.FTDI232
 			
    			// Success also requires that every byte was written, since a write timeout can return
    			// FT_OK with a partial count.
-   			return ((m_ftStatus==FT_STATUS.FT_OK) && (bytesWritten == bytesToWrite)) ? true : false;        
+   			return (m_ftStatus==FT_STATUS.FT_OK) && (bytesWritten == bytesToWrite);        
 		}
 		
 		/// <summary>
@@ -839,7 +839,7 @@ namespace Seldevio.FTDI232
 				m_ftStatus = FT_Write(m_ftHandle, (void*) pbBuff, bytesToWrite, out bytesWritten);
 			}
 			
-   			return ((m_ftStatus==FT_STATUS.FT_OK) && (bytesWritten == bytesToWrite)) ? true : false;        
+   			return (m_ftStatus==FT_STATUS.FT_OK) && (bytesWritten == bytesToWrite);        
 		}
 		
 		unsafe public bool WriteBytes(byte[] bytes, int length)
@@ -856,7 +856,7 @@ namespace Seldevio.FTDI232
 				m_ftStatus = FT_Write(m_ftHandle, (void*) pbBuffer, bytesToWrite, out bytesWritten);
 			}
 			
-			return ((m_ftStatus==FT_STATUS.FT_OK) && (bytesWritten==bytesToWrite)) ? true : false;
+			return (m_ftStatus==FT_STATUS.FT_OK) && (bytesWritten==bytesToWrite);
 		}
 		
 		/// <summary>
@@ -879,8 +879,7 @@ namespace Seldevio.FTDI232
 		    }
 
             uint bytesRead;
-            uint bytesToRead = 0;
-			bytesToRead = NumInBytes;
+            uint bytesToRead = NumInBytes;
 				if(bytesToRead > 0)
 				{
 					if (m_bReadRunning)
@@ -909,7 +908,7 @@ namespace Seldevio.FTDI232
 				
 			m_readThreadWaiting = false;
 
-			return (m_ftStatus==FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus==FT_STATUS.FT_OK;
 		}
 		
 		/// <summary>
@@ -1124,7 +1123,7 @@ namespace Seldevio.FTDI232
 			// parity are their ordinal values. Unlike the setters above, this does not check
 			// IsOpen.
 			m_ftStatus = FT_SetDataCharacteristics(m_ftHandle, (byte) wordLength, (byte) stopBits, (byte) parity);
-			return (m_ftStatus == FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus == FT_STATUS.FT_OK;
 		}
 		
 		/// <summary>
@@ -1138,7 +1137,7 @@ namespace Seldevio.FTDI232
 		{
 			// Xon and Xoff are cut to their low byte.
 			m_ftStatus = FT_SetFlowControl(m_ftHandle, (ushort) flowcontrol, (byte) Xon, (byte) Xoff);
-			return (m_ftStatus == FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus == FT_STATUS.FT_OK;
 		}
 
         /// <summary>
@@ -1150,7 +1149,7 @@ namespace Seldevio.FTDI232
         public bool SetUSBParameters(uint InTransferSize, uint OutTransferSize)
         {
             m_ftStatus = FT_SetUSBParameters(m_ftHandle, InTransferSize, OutTransferSize);
-			return (m_ftStatus == FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus == FT_STATUS.FT_OK;
         }
         
         /// <summary>
@@ -1162,7 +1161,7 @@ namespace Seldevio.FTDI232
         {
             // Values outside 0 to 255 wrap when cast to byte. For example, 256 becomes 0.
             m_ftStatus = FT_SetLatencyTimer(m_ftHandle, (byte) LatencyTimer);
-			return (m_ftStatus == FT_STATUS.FT_OK) ? true : false;
+			return m_ftStatus == FT_STATUS.FT_OK;
         }
         
         #region CTS Check
@@ -1172,11 +1171,11 @@ namespace Seldevio.FTDI232
         /// <returns>True if the CTS line is set.</returns>
         public bool GetCTS()
         {
-			uint MButton = 0;
-            m_ftStatus = FT_GetModemStatus(m_ftHandle, ref MButton);
-			// Bit 0x0010 of the modem status is read as the CTS line. A failed call leaves MButton
+			uint modemStatus = 0;
+            m_ftStatus = FT_GetModemStatus(m_ftHandle, ref modemStatus);
+			// Bit 0x0010 of the modem status is read as the CTS line. A failed call leaves modemStatus
 			// at 0, which reports false.
-			return ((MButton & 0x0010) !=0 ) ? true : false;
+			return (modemStatus & 0x0010) !=0 ;
         }
         #endregion
 	}
