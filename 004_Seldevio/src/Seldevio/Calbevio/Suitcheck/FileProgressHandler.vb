@@ -1,6 +1,4 @@
 Imports Seldevio.Calbevio.Suitcheck
-Imports Seldevio.Calbevio.Suitcheck.Exceptions
-Imports Seldevio.Calbevio.Suitcheck.Parameters
 
 Namespace Seldevio.Calbevio.Suitcheck
 
