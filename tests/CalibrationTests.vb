@@ -59,7 +59,7 @@ Public Class CalibrationTests
             Assert.True(CBool(GetPrivate(calibration, "_CALIBRATING")))
             Assert.True(PumpUntil(Function() Not CBool(GetPrivate(calibration, "_CALIBRATING")), 10))
             Assert.Equal(DateTime.Today, main.driver.CalDate)
-            Assert.True(CBool(GetPrivate(calibration, "_tool")))
+            Assert.True(CBool(GetPrivate(calibration, "_DEVICE_OPEN")))
             main.CloseDevice()
         End Using
     End Sub

@@ -20,9 +20,9 @@ Public Class AboutForm
         parentMainForm = DirectCast(MainParentForm, MainForm)
 
         '' Add the version number (build)
-        Dim myString As String = Application.ProductVersion
-        myString = myString.Substring(0, myString.LastIndexOf("."))
-        labelVersion.Text = myText.Bv & myString & ")"
+        Dim version As String = Application.ProductVersion
+        version = version.Substring(0, version.LastIndexOf("."))
+        labelVersion.Text = myText.Bv & version & ")"
 
 		'
 		' We are not properly rendering the contents in Designer View on DELL N/B (XP) and EEE PC (Xandros Linux Mono)
@@ -41,7 +41,7 @@ Public Class AboutForm
 	''' the code in this method will run in a different thread
 	''' Telling the main form to open the device when it is not calibrating.
 	''' </summary>
-    Private Sub ThreadProcSafeForm()
+    Private Sub OpenDeviceThreadProc()
         ' Runs on the worker thread, so the splash keeps ticking while the device opens.
         If Not parentMainForm.Calibrating Then parentMainForm.OpenDevice()
     End Sub
@@ -88,7 +88,7 @@ Public Class AboutForm
         ' Activated fires again.
         If firstRunAfterActivate Then
             firstRunAfterActivate = False
-            workThread = New Thread(New ThreadStart(AddressOf ThreadProcSafeForm))
+            workThread = New Thread(New ThreadStart(AddressOf OpenDeviceThreadProc))
             workThread.Start()
         End If
 

@@ -7,7 +7,7 @@ Partial Public Class CalibrationForm
     ''' Shown beside this form as a child of the same MDI parent, and closed only when this form is
     ''' allowed to close.
     ''' </summary>
-    Dim TIF As TesterInfoForm
+    Dim testerInfo As TesterInfoForm
 
 #Region " Private Variables "
 
@@ -15,7 +15,7 @@ Partial Public Class CalibrationForm
     ''' True only while the parent reports the device open. Closing this form is refused while it is
     ''' set.
     ''' </summary>
-    Private _tool As Boolean = False
+    Private _DEVICE_OPEN As Boolean = False
     Private _READING As Boolean = False
     ''' <summary>
     ''' Takes precedence over _READING in SetUIState. Cleared when polling sees Idle or
@@ -45,26 +45,26 @@ Partial Public Class CalibrationForm
         _MainParentForm = MainParentForm
         driver = CType(_MainParentForm, MainForm).driver
 
-        _tool = False
+        _DEVICE_OPEN = False
         _READING = False
         _CALIBRATING = False
 
-        TIF = New Seldevio.Calbevio.Suitcheck.TesterInfoForm(_MainParentForm)
-        TIF.MdiParent = CType(_MainParentForm, MainForm)
-        TIF.WindowState = FormWindowState.Normal
-        TIF.RemoveCloseButton()
-        TIF.Show()
+        testerInfo = New Seldevio.Calbevio.Suitcheck.TesterInfoForm(_MainParentForm)
+        testerInfo.MdiParent = CType(_MainParentForm, MainForm)
+        testerInfo.WindowState = FormWindowState.Normal
+        testerInfo.RemoveCloseButton()
+        testerInfo.Show()
 
     End Sub
 
 #Region " Calibration "
 
     ''' <summary>
-    ''' Sends unit code 0 mm, 1 cm, 2 in or 3 Standard, then reopens the device so TIF and _tool
-    ''' reflect the change.
+    ''' Sends unit code 0 mm, 1 cm, 2 in or 3 Standard, then reopens the device so testerInfo and
+    ''' _DEVICE_OPEN reflect the change.
     ''' </summary>
     Private Sub bSetUnits_Click(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim strUnits As Integer = 0
+        Dim unitsCode As Integer = 0
 
         _READING = True
 
@@ -72,23 +72,23 @@ Partial Public Class CalibrationForm
 
         If rbMillimeters.Checked() Then
 
-            strUnits = 0
+            unitsCode = 0
 
         ElseIf rbCentimeters.Checked() Then
 
-            strUnits = 1
+            unitsCode = 1
 
         ElseIf rbInches.Checked() Then
 
-            strUnits = 2
+            unitsCode = 2
 
         Else
 
-            strUnits = 3
+            unitsCode = 3
 
         End If
 
-        Me.driver.DoSetUnits(strUnits)
+        Me.driver.DoSetUnits(unitsCode)
 
         Me.CloseUnit()
         Me.OpenUnit()
@@ -105,33 +105,33 @@ Partial Public Class CalibrationForm
     ''' </summary>
     Private Sub nudStd_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim StdUnits As Integer = Decimal.ToInt32(nudStd.Value)
-        Dim StrUnits As String = ""
+        Dim standard As Integer = Decimal.ToInt32(nudStd.Value)
+        Dim standardName As String = ""
 
-        Select Case StdUnits
+        Select Case standard
             Case 0
-                StrUnits = "Millimeters"
+                standardName = "Millimeters"
             Case 1
-                StrUnits = "Centimeters"
+                standardName = "Centimeters"
             Case 2
-                StrUnits = "Inches"
+                standardName = "Inches"
             Case Else
-                StrUnits = "Standard"
+                standardName = "Standard"
         End Select
 
-        tbStd.Text = StrUnits
+        tbStd.Text = standardName
 
     End Sub
 
     Private Sub bSetStd_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
-        Dim StdUnits As Integer = Decimal.ToInt32(nudStd.Value)
+        Dim standard As Integer = Decimal.ToInt32(nudStd.Value)
 
         _READING = True
 
         SetUIState()
 
-        Me.driver.DoSetStandard(StdUnits)
+        Me.driver.DoSetStandard(standard)
 
         Me.CloseUnit()
         Me.OpenUnit()
@@ -248,10 +248,10 @@ Partial Public Class CalibrationForm
 
 
     Private Sub CalibrationForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-        ' The device must be closed first. TIF is closed only when this form actually closes.
-        e.Cancel = _tool
-        If (Not _tool) Then
-            TIF.Close()
+        ' The device must be closed first. testerInfo is closed only when this form actually closes.
+        e.Cancel = _DEVICE_OPEN
+        If (Not _DEVICE_OPEN) Then
+            testerInfo.Close()
         End If
     End Sub
 
@@ -261,16 +261,16 @@ Partial Public Class CalibrationForm
 
     'Open the unit
     Private Sub OpenUnit()
-        ' A failed open leaves _tool False, so the setting groups stay disabled.
-        _tool = CType(_MainParentForm, MainForm).OpenDevice()
-        TIF.UpdateDetails()
+        ' A failed open leaves _DEVICE_OPEN False, so the setting groups stay disabled.
+        _DEVICE_OPEN = CType(_MainParentForm, MainForm).OpenDevice()
+        testerInfo.UpdateDetails()
     End Sub
 
     'Close the unit
     Private Sub CloseUnit()
         CType(_MainParentForm, MainForm).CloseDevice()
-        _tool = False
-        TIF.UpdateDetails()
+        _DEVICE_OPEN = False
+        testerInfo.UpdateDetails()
     End Sub
 
 #End Region
@@ -302,12 +302,12 @@ Partial Public Class CalibrationForm
         Else
             ' Reset the UI
             Me.Cursor = Cursors.Default
-            bCopy.Enabled = _tool
-            bTakeReading.Enabled = (Not _tool)
-            gbCalibration.Enabled = _tool
-            gbInput.Enabled = _tool
-            gbOutput.Enabled = _tool
-            gbRelay.Enabled = _tool
+            bCopy.Enabled = _DEVICE_OPEN
+            bTakeReading.Enabled = (Not _DEVICE_OPEN)
+            gbCalibration.Enabled = _DEVICE_OPEN
+            gbInput.Enabled = _DEVICE_OPEN
+            gbOutput.Enabled = _DEVICE_OPEN
+            gbRelay.Enabled = _DEVICE_OPEN
         End If
     End Sub
 

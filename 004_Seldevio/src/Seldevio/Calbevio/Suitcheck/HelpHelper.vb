@@ -22,7 +22,7 @@ Public Class HelpHelper
 
 	Public Shared Sub ShowHelpContents(ByVal sender As Object)
 		' Obtain applications start up path
-        Dim help_file As String = System.Windows.Forms.Application.StartupPath + "\SuitTester.chm"
+        Dim help_file As String = System.Windows.Forms.Application.StartupPath + "\" & HELP_CHM
 		If Not File.Exists(help_file) Then
 			MessageBox.Show("Could not find CHM file")
 			Exit Sub
