@@ -14,8 +14,8 @@ Namespace Seldevio.Calbevio.Suitcheck
     Public Event adviseFileProgress As FileProgressHandler
 
     Private mDataFormat As DataFormats = DataFormats.XMLText
-    Private mFileHashString As String
-    Private mHashHeaderString As System.Collections.SortedList
+    Private mFileHeaderString As String
+    Private mHeaderStrings As System.Collections.SortedList
     Private mParameterSet As ParameterSet
     Private mCreationDate As DateTime
     Private mModifiedDate As DateTime
@@ -47,7 +47,7 @@ Namespace Seldevio.Calbevio.Suitcheck
       If FileHeaderString.IndexOf(" ") > -1 Then
         Throw New ArgumentException("FileHeaderString contains spaces - not allowed in File Header string")
       End If
-      mFileHashString = FileHeaderString
+      mFileHeaderString = FileHeaderString
     End Sub
 
     Private Sub ClearProperties()
@@ -56,7 +56,7 @@ Namespace Seldevio.Calbevio.Suitcheck
       mFileVersion = Integer.MinValue
       mCreationDate = DateTime.MinValue
       mModifiedDate = DateTime.MinValue
-      mHashHeaderString = New SortedList
+      mHeaderStrings = New SortedList
     End Sub
 #End Region
 
@@ -93,7 +93,7 @@ Namespace Seldevio.Calbevio.Suitcheck
       Dim done As Boolean
 
       'Init the table
-      mHashHeaderString.Clear()
+      mHeaderStrings.Clear()
       mCreationDate = DateTime.MinValue
       mModifiedDate = DateTime.MinValue
       mFileVersion = Integer.MinValue
@@ -103,7 +103,7 @@ Namespace Seldevio.Calbevio.Suitcheck
       done = mXMLReader.Read()
       done = mXMLReader.Read()
 
-      If mXMLReader.LocalName <> mFileHashString Then
+      If mXMLReader.LocalName <> mFileHeaderString Then
         Throw New FileLoadException("Incorrect file type", FileName)
       End If
 
@@ -141,7 +141,7 @@ Namespace Seldevio.Calbevio.Suitcheck
               End If
             End If
 
-          Case mFileHashString
+          Case mFileHeaderString
             done = False
         End Select
       Loop
@@ -206,9 +206,9 @@ Namespace Seldevio.Calbevio.Suitcheck
               ReadParameters(XMLReader)
             End If
           Case Else
-            If Not mHashHeaderString.Contains(XMLReader.LocalName) Then
+            If Not mHeaderStrings.Contains(XMLReader.LocalName) Then
               key = XMLReader.LocalName
-              mHashHeaderString.Add(key, XMLReader.ReadElementString())
+              mHeaderStrings.Add(key, XMLReader.ReadElementString())
             End If
         End Select
       Loop
@@ -372,7 +372,7 @@ Namespace Seldevio.Calbevio.Suitcheck
       mFileStream.Read(bytes, 0, bytes.Length)
       ' One character a byte, so a character's index is its offset in the file.
       Dim text As String = System.Text.Encoding.GetEncoding("iso-8859-1").GetString(bytes)
-      Dim start As Integer = text.IndexOf("</" & mFileHashString & ">") + mFileHashString.Length + 3
+      Dim start As Integer = text.IndexOf("</" & mFileHeaderString & ">") + mFileHeaderString.Length + 3
       If start < text.Length AndAlso text(start) = ControlChars.Cr Then start += 1
       If start < text.Length AndAlso text(start) = ControlChars.Lf Then start += 1
       Return start
@@ -415,7 +415,7 @@ Namespace Seldevio.Calbevio.Suitcheck
         XMLWriter = New XmlTextWriter(FSStream, System.Text.Encoding.UTF8)
         XMLWriter.Formatting = Xml.Formatting.Indented
         XMLWriter.WriteStartDocument()
-        XMLWriter.WriteStartElement(mFileHashString)
+        XMLWriter.WriteStartElement(mFileHeaderString)
 
         'File Hash header
         XMLWriter.WriteStartElement("FileHash")
@@ -451,9 +451,9 @@ Namespace Seldevio.Calbevio.Suitcheck
         XMLWriter.WriteStartElement("FileStrings")
         Dim Key As String
         Dim Value As String
-        For i = 0 To mHashHeaderString.Count - 1
-          Key = DirectCast(mHashHeaderString.GetKey(i), String)
-          Value = DirectCast(mHashHeaderString.GetByIndex(i), String)
+        For i = 0 To mHeaderStrings.Count - 1
+          Key = DirectCast(mHeaderStrings.GetKey(i), String)
+          Value = DirectCast(mHeaderStrings.GetByIndex(i), String)
           XMLWriter.WriteStartElement(Key)
           XMLWriter.WriteString(Value)
           XMLWriter.WriteEndElement()
@@ -570,18 +570,18 @@ Namespace Seldevio.Calbevio.Suitcheck
       If Name.IndexOf(" ") > -1 Then
         Throw New ArgumentException("Name contains spaces - not allowed in File Hash string")
       End If
-      mHashHeaderString.Add(Name, Value)
+      mHeaderStrings.Add(Name, Value)
     End Sub
 
     Public Sub RemoveCustomFileString(ByVal Name As String)
       If Name.IndexOf(" ") > -1 Then
         Throw New ArgumentException("Name contains spaces - not allowed in File Hash string")
       End If
-      mHashHeaderString.Remove(Name)
+      mHeaderStrings.Remove(Name)
     End Sub
 
     Public Sub RemoveCustomFileStrings()
-      mHashHeaderString.Clear()
+      mHeaderStrings.Clear()
     End Sub
 
     Public Function GetCustomFileString(ByVal Name As String) As String
@@ -589,8 +589,8 @@ Namespace Seldevio.Calbevio.Suitcheck
       If Name.IndexOf(" ") > -1 Then
         Throw New ArgumentException("Name contains spaces - not allowed in File Hash string")
       End If
-      If mHashHeaderString.ContainsKey(Name) Then
-        value = DirectCast(mHashHeaderString.GetByIndex(mHashHeaderString.IndexOfKey(Name)), String)
+      If mHeaderStrings.ContainsKey(Name) Then
+        value = DirectCast(mHeaderStrings.GetByIndex(mHeaderStrings.IndexOfKey(Name)), String)
       End If
       Return value
     End Function
@@ -613,16 +613,16 @@ Namespace Seldevio.Calbevio.Suitcheck
     Private Function CalculateHashString(ByVal asASCII As Boolean) As String
       Dim str As String
 
-      str = mFileHashString
+      str = mFileHeaderString
       str += mCreationDate.ToString("dd/MM/yyyy HH:mm:ss", mCultureInfo)
       str += mModifiedDate.ToString("dd/MM/yyyy HH:mm:ss", mCultureInfo)
       str += mFileVersion.ToString
 
       Dim i As Integer
-      If mHashHeaderString.Count <> 0 Then
-        For i = 0 To mHashHeaderString.Count - 1
-          str += DirectCast(mHashHeaderString.GetKey(i), String)
-          str += DirectCast(mHashHeaderString.GetByIndex(i), String)
+      If mHeaderStrings.Count <> 0 Then
+        For i = 0 To mHeaderStrings.Count - 1
+          str += DirectCast(mHeaderStrings.GetKey(i), String)
+          str += DirectCast(mHeaderStrings.GetByIndex(i), String)
         Next
       End If
       If Not mParameterSet Is Nothing Then
