@@ -75,37 +75,37 @@ Public Module Constants
     Public Const DISPLAYFORM_TITLE_CLOSED As String = " - "
     Public Const TEST_IN_PROGRESS As String = "Test In Progress"
     Public Const SUIT_TEST_ABORTED_TITLE As String = "Test Aborted"
-    Public Const NOT_SAVING_CHAR As String = " (saved)"
-    Public Const FILE_ARE_LOADING_CHAR As String = " (read-only)"
+    Public Const SAVED_TITLE_SUFFIX As String = " (saved)"
+    Public Const READ_ONLY_TITLE_SUFFIX As String = " (read-only)"
 #End Region
 
 #Region "Status bar"
     ' The result shown until the tester reports one.
-    Public Const SUIT_PRESSURE_UNITS_KPA As String = "no result"
-    Public Const SUIT_TEST_INFLATING As String = "Starting: "
-    Public Const SUIT_LEAK_TEST As String = "Inflating: "
+    Public Const SUIT_NO_RESULT As String = "no result"
+    Public Const SUIT_TEST_STARTING As String = "Starting: "
+    Public Const SUIT_TEST_INFLATING As String = "Inflating: "
     Public Const SUIT_TEST_STABILISING As String = "Stabilising: "
-    Public Const SUIT_TEST_LEAK As String = "Preparing: "
+    Public Const SUIT_TEST_PREPARING As String = "Preparing: "
     Public Const SUIT_TEST_IN_PROGRESS As String = "Testing: "
-    ' SUIT_TIME starts SUIT_TEST_FINISHED, so the final reading is still shown after the test.
-    Public Const SUIT_TIME As String = "Test finished"
+    ' Starts SUIT_TEST_FINISHED, so the final reading is still shown after the test.
+    Public Const SUIT_TEST_FINISHED_PREFIX As String = "Test finished"
     Public Const SUIT_TEST_FINISHED As String = "Test finished: "
     Public Const SUIT_PASS As String = "Passed"
     Public Const SUIT_FAIL As String = "Failed"
     Public Const SUIT_TEST_ABORTED As String = "Test aborted"
     Public Const SUIT_FORM_CLOSED As String = "Test aborted"
-    Public Const DECREASE_PRESSURE As String = "Stage: "
+    Public Const STAGE_PREFIX As String = "Stage: "
     Public Const STARTING_UP As String = "Starting up"
-    Public Const REDUCE_PRESSURE As String = "Fast inflation"
-    Public Const INCREASE_PRESSURE As String = "Slow inflation"
+    Public Const FAST_INFLATION As String = "Fast inflation"
+    Public Const SLOW_INFLATION As String = "Slow inflation"
     Public Const STABILISATION As String = "Stabilisation "
-    Public Const INHIBIT_MODE As String = "Preparing the test"
+    Public Const PREPARING_TEST As String = "Preparing the test"
     Public Const SUIT_TEST As String = "Suit test"
-    Public Const REDUCE_PRESSURE_QUICKLY As String = "Deflating"
-    Public Const KPA_SECONDS As String = " - last reading: "
+    Public Const DEFLATING As String = "Deflating"
+    Public Const LAST_READING As String = " - last reading: "
     Public Const SUIT_UNIT As String = "Suit: "
     Public Const SUIT_NO_SUIT_NUMBER As String = "no suit number"
-    Public Const EXCLAMATION_POINT As String = " ("
+    Public Const OPEN_BRACKET As String = " ("
     Public Const STATUS_FILE_CREATION_DATE As String = "Created: "
 #End Region
 
@@ -139,7 +139,7 @@ Public Module Constants
     Public Const UNITNAME_INH2O As String = "inH2O"
     Public Const UNITNAME_PSI As String = "psi"
     ' The form's default unit holds whole numbers, as Settings.Units ("Pa") and the tester take them.
-    Public Const UNITNAME_MMHG As String = "Pa"
+    Public Const UNITNAME_PA As String = "Pa"
 #End Region
 
 End Module

@@ -40,7 +40,7 @@ Partial Public Class CustomParametersForm
     ''' <summary>
     ''' Sets the scale, decimal places and range of all four pressure controls. Set it before the
     ''' pressure properties, whose setters convert and clamp using these values. Any value other
-    ''' than 1, 2 or 3 selects mmHg.
+    ''' than 1, 2 or 3 selects Pa.
     ''' </summary>
     Public WriteOnly Property Units() As Integer
         Set(ByVal value As Integer)
@@ -65,7 +65,7 @@ Partial Public Class CustomParametersForm
                     minimum = 4
                     decimals_ = 2
                 Case Else
-                    SetAllUnits(UNITNAME_MMHG)
+                    SetAllUnits(UNITNAME_PA)
                     maximum = 2500
                     minimum = 1
                     decimals_ = 0

@@ -14,8 +14,8 @@ Public Class DisplayForm
     'Current culture
     Private CI As IFormatProvider
 
-    'Number of decimal places for volts
-    Private VoltsFormatString As String
+    'Number of decimal places for the pressure
+    Private PressureFormatString As String
 
     'number of samples to acquire
     Private m_MaxSamples As Integer
@@ -111,7 +111,7 @@ Public Class DisplayForm
 
         'Store the suit number
         m_SuitNumber = SuitNumber
-        m_result = SUIT_PRESSURE_UNITS_KPA
+        m_result = SUIT_NO_RESULT
 
         'Save the channel we are associated with
         m_TestChannel = Channel
@@ -187,7 +187,7 @@ Public Class DisplayForm
 
             ' This must run after setupSuitTesterTestParams, because it reads DecimalPlaces from
             ' parameter 0, which that call creates.
-            SetFormatForVoltage()
+            SetFormatForPressure()
 
             'number of samples to acquire
             graph.MaxSamples = m_MaxSamples
@@ -438,63 +438,63 @@ Public Class DisplayForm
     ''' DisableTimerAdvise. Title and status updates go through the InvokeRequired-aware setters.
     ''' </summary>
     Private Sub DriverTimer(ByVal sender As Object)
-        Dim voltVal As Single = 0
+        Dim pressure As Single = 0
         Dim mode As Driver.TEST_MODES = driver.GetMode(m_TestChannel, False)
         Dim thisReading As String = ""
 
-        'Display the voltage and status on the screen
+        'Display the pressure and status on the screen
         Select Case mode
 
             Case Driver.TEST_MODES.TEST_RAW_PULSE
-                thisReading = SUIT_LEAK_TEST
+                thisReading = SUIT_TEST_INFLATING
 
                 'Read in ADC value
-                voltVal = driver.ReadPressure(m_TestChannel)
+                pressure = driver.ReadPressure(m_TestChannel)
 
                 ' The pressure is formatted with the parameter's decimal places, for example
                 ' "0.00" for 2.
-                thisReading += voltVal.ToString(VoltsFormatString)
+                thisReading += pressure.ToString(PressureFormatString)
 
             Case Driver.TEST_MODES.TEST_RAW_START_PULSE
-                thisReading = SUIT_TEST_INFLATING
+                thisReading = SUIT_TEST_STARTING
                 'Read in ADC value
-                voltVal = driver.ReadPressure(m_TestChannel)
+                pressure = driver.ReadPressure(m_TestChannel)
 
-                thisReading += voltVal.ToString(VoltsFormatString)
+                thisReading += pressure.ToString(PressureFormatString)
 
             Case Driver.TEST_MODES.TEST_RAW_STABILISATION
 
                 thisReading = SUIT_TEST_STABILISING
 
                 'Read in ADC value
-                voltVal = driver.ReadPressure(m_TestChannel)
+                pressure = driver.ReadPressure(m_TestChannel)
 
-                thisReading += voltVal.ToString(VoltsFormatString)
+                thisReading += pressure.ToString(PressureFormatString)
 
             Case Driver.TEST_MODES.TEST_RAW_MONITOR
 
-                thisReading = SUIT_TEST_LEAK
+                thisReading = SUIT_TEST_PREPARING
 
                 'Read in ADC value
-                voltVal = driver.ReadPressure(m_TestChannel)
+                pressure = driver.ReadPressure(m_TestChannel)
 
-                thisReading += voltVal.ToString(VoltsFormatString)
+                thisReading += pressure.ToString(PressureFormatString)
 
             Case Driver.TEST_MODES.TEST_SUIT
 
                 thisReading = SUIT_TEST_IN_PROGRESS
 
                 'Read in ADC value
-                voltVal = driver.ReadPressure(m_TestChannel)
+                pressure = driver.ReadPressure(m_TestChannel)
 
-                thisReading += voltVal.ToString(VoltsFormatString)
+                thisReading += pressure.ToString(PressureFormatString)
 
             Case Driver.TEST_MODES.TEST_FS
 
                 thisReading = SUIT_TEST_FINISHED
 
                 'Read in ADC value
-                voltVal = driver.ReadPressure(m_TestChannel)
+                pressure = driver.ReadPressure(m_TestChannel)
 
             ' These modes leave thisReading empty. The status is then updated only while
             ' m_startingTest is True.
@@ -507,10 +507,10 @@ Public Class DisplayForm
         If mode = Driver.TEST_MODES.TEST_SUIT OrElse mode = Driver.TEST_MODES.TEST_FS Then
 
             'Add values to the Parameter set and the Datastore
-            If voltVal <> -1 Then
+            If pressure <> -1 Then
 
-                'Add the Voltage to the Parameter.
-                ps.GetParameter(0).Value = voltVal
+                'Add the pressure to the Parameter.
+                ps.GetParameter(0).Value = pressure
 
                 'Create a new row within the store and add the value to the store at the current row index.
                 ds.CreateNewRow()
@@ -568,22 +568,22 @@ Public Class DisplayForm
         End If
 
         'Only update the screen if specified.
-        If m_startingTest OrElse thisReading.StartsWith(SUIT_TIME) Then
+        If m_startingTest OrElse thisReading.StartsWith(SUIT_TEST_FINISHED_PREFIX) Then
 
             'Update the reading display on the form
             SetStatusText(StatusBarPanels.datePanel, thisReading)
 
             'Display the moving time
-            Dim CurrentTestType As String = DECREASE_PRESSURE
+            Dim CurrentTestType As String = STAGE_PREFIX
             CurrentTestType += GetModeString(mode)
 
-            If (thisReading.StartsWith(SUIT_TEST_LEAK)) AndAlso ds.NumReadings > 0 Then
+            If (thisReading.StartsWith(SUIT_TEST_PREPARING)) AndAlso ds.NumReadings > 0 Then
                 'Display pressure reading
-                CurrentTestType += KPA_SECONDS
+                CurrentTestType += LAST_READING
                 ' This shows the last stored reading from the data store, not the value read on
                 ' this tick.
-                voltVal = CSng(ds.GetValue(ps.GetParameter(0), ds.NumReadings - 1))
-                CurrentTestType += voltVal.ToString(VoltsFormatString)
+                pressure = CSng(ds.GetValue(ps.GetParameter(0), ds.NumReadings - 1))
+                CurrentTestType += pressure.ToString(PressureFormatString)
             End If
 
             SetStatusText(StatusBarPanels.statusPanel, CurrentTestType)
@@ -795,11 +795,11 @@ Public Class DisplayForm
 
     ' Methods
 
-    'Sets up the format for a string when displaying the volts value
-    Private Sub SetFormatForVoltage()
+    'Sets up the format for a string when displaying the pressure
+    Private Sub SetFormatForPressure()
         ' Builds a .NET custom format from the parameter's decimal places: 0 gives "0" and 3 gives
         ' "0.000". If there is no parameter, 0 places are used.
-        Dim decimalPlaces As String = "0"
+        Dim formatString As String = "0"
         Dim thisNumDP As Integer = 0
 
         If ps.GetParameter(0) IsNot Nothing Then
@@ -810,14 +810,14 @@ Public Class DisplayForm
         'array should contain
         If thisNumDP > 0 Then
 
-            decimalPlaces += "."
+            formatString += "."
 
             Dim dpIdx As Integer
             For dpIdx = 0 To thisNumDP - 1
-                decimalPlaces += "0"
+                formatString += "0"
             Next
         End If
-        VoltsFormatString = decimalPlaces
+        PressureFormatString = formatString
     End Sub
 
 

@@ -27,13 +27,13 @@ Partial Public Class DisplayForm
             'Store in an array.
             Dim notesArray() As String = notes.Split(seperators)
 
-            Dim aint As String
-            For Each aint In notesArray
+            Dim noteLine As String
+            For Each noteLine In notesArray
 
                 ' Result lines added to the notes after a save or load are excluded, so they are
                 ' not stored again as user notes.
-                If aint <> NOTES_PASSED_RESULT_STRING AndAlso aint <> NOTES_FAILED_RESULT_STRING AndAlso aint <> "" Then
-                    m_notes.Add(aint)
+                If noteLine <> NOTES_PASSED_RESULT_STRING AndAlso noteLine <> NOTES_FAILED_RESULT_STRING AndAlso noteLine <> "" Then
+                    m_notes.Add(noteLine)
                 End If
 
             Next
@@ -85,7 +85,7 @@ Partial Public Class DisplayForm
 
         ' After saving, the notes can no longer be edited.
         notesForm.Enabled = False
-        Me.Text = m_FileName & NOT_SAVING_CHAR
+        Me.Text = m_FileName & SAVED_TITLE_SUFFIX
 
         If suitTesterTestParams.PassFail Then
             m_result = NOTES_PASSED_RESULT_STRING
@@ -132,7 +132,7 @@ Partial Public Class DisplayForm
             End If
 
             ' m_result is "Passed" or "Failed" after a save or load.
-            s += EXCLAMATION_POINT & m_result & ")"
+            s += OPEN_BRACKET & m_result & ")"
             SetStatusText(StatusBarPanels.statusPanel, s)
 
             'Second panel
@@ -155,8 +155,8 @@ Partial Public Class DisplayForm
         dataFormatString(0) = LOAD_MONIT_DATA_FORMAT
 
         'The date format
-        Dim dateFormat2 As System.IFormatProvider
-        dateFormat2 = New System.Globalization.CultureInfo(MET_CULTURE_ENGLISH_STRING, True)
+        Dim dateCulture As System.IFormatProvider
+        dateCulture = New System.Globalization.CultureInfo(MET_CULTURE_ENGLISH_STRING, True)
 
         'Inialize input stream
         Dim strm As System.IO.FileStream = New System.IO.FileStream(m_FilePath & LOCATION_SEPERATOR & m_FileName, IO.FileMode.Open)
@@ -175,7 +175,7 @@ Partial Public Class DisplayForm
             'Read in date test data was created
             lineRead = filestream.ReadLine()
             ' The date must match LOAD_MONIT_DATA_FORMAT exactly, apart from extra white space.
-            m_file.CreationDate = DateTime.ParseExact(lineRead, dataFormatString, dateFormat2, Globalization.DateTimeStyles.AllowWhiteSpaces)
+            m_file.CreationDate = DateTime.ParseExact(lineRead, dataFormatString, dateCulture, Globalization.DateTimeStyles.AllowWhiteSpaces)
 
             'Read in the test mode 
             lineRead = filestream.ReadLine()      'eg. Legacy, Enhanced leak
@@ -293,9 +293,9 @@ Partial Public Class DisplayForm
 
                 ' Single.Parse uses the current culture. A line that fails to parse ends the load
                 ' through the Catch.
-                Dim floatString As Single = Single.Parse(lineRead)
+                Dim reading As Single = Single.Parse(lineRead)
 
-                ps.GetParameter(0).Value = floatString
+                ps.GetParameter(0).Value = reading
 
                 'Create a new row within the store and add the value to the store at the current row index.
                 ds.CreateNewRow()
@@ -417,7 +417,7 @@ Partial Public Class DisplayForm
         ' Legacy files go through ReadMonitFile. All other files are read by the FileManager.
         Dim returnVal As Boolean = False
 
-        Me.Text = m_FileName & FILE_ARE_LOADING_CHAR
+        Me.Text = m_FileName & READ_ONLY_TITLE_SUFFIX
 
         ' File load occurs here
         If System.IO.Path.GetExtension(m_FileName) = LEGACY_FILE_FORMAT Then
@@ -440,7 +440,7 @@ Partial Public Class DisplayForm
 
             ' Each number or date read in this branch must be present and parse, or an exception
             ' leaves LoadFile. A missing text header reads as empty.
-            Dim count As Integer = CInt(Int32.Parse(m_file.GetCustomFileString(HEADER_FILE_NUMLINES)))
+            Dim count As Integer = Int32.Parse(m_file.GetCustomFileString(HEADER_FILE_NUMLINES))
             m_SuitNumber = m_file.GetCustomFileString(HEADER_FILE_SUITNUMBER)
             Dim ctr As Integer = 0
 
@@ -668,7 +668,7 @@ Partial Public Class DisplayForm
             Case Driver.TEST_MODES.TEST_NONE
                 mode = STAR_SPACE_LITERAL
             Case Driver.TEST_MODES.TEST_RAW_PULSE
-                mode = REDUCE_PRESSURE
+                mode = FAST_INFLATION
             Case Driver.TEST_MODES.TEST_RAW_START_PULSE
                 mode = STARTING_UP
             Case Driver.TEST_MODES.TEST_RAW_STABILISATION
@@ -685,13 +685,13 @@ Partial Public Class DisplayForm
                 mode &= (seconds Mod 60)
                 mode += SPACE_LITERAL
             Case Driver.TEST_MODES.TEST_RAW_MONITOR
-                mode = INHIBIT_MODE
+                mode = PREPARING_TEST
             Case Driver.TEST_MODES.TEST_SUIT
                 mode = SUIT_TEST
             Case Driver.TEST_MODES.TEST_FS
-                mode = REDUCE_PRESSURE_QUICKLY
+                mode = DEFLATING
             Case Driver.TEST_MODES.TEST_LS
-                mode = INCREASE_PRESSURE
+                mode = SLOW_INFLATION
 
         End Select
 
