@@ -24,7 +24,7 @@ Public Class DisplayForm
     Private m_TestFinished As Boolean
 
     'Is the data timer advised (a test is being logged)
-    Private m_SavingFile As Boolean
+    Private m_LoggingTest As Boolean
 
     ''' <summary>
     ''' When True, OnClosing skips SaveFile. Only StartLogging sets it False; saving, aborting and
@@ -173,7 +173,7 @@ Public Class DisplayForm
 
         'Initial state
         m_startingTest = False
-        m_SavingFile = False
+        m_LoggingTest = False
         m_OpenFileSuccess = False
 
         'Check if we are creating a new file or working with an existing one.
@@ -261,7 +261,7 @@ Public Class DisplayForm
     Private Sub OnClosing(ByVal Sender As Object, ByVal E As System.ComponentModel.CancelEventArgs)
 
         'Try to close
-        If m_SavingFile Then
+        If m_LoggingTest Then
 
             'Logging a test, so ask the user if they accept it.
             E.Cancel = (MessageBox.Show(MESSAGEBOX_CLOSE_AND_ABORT_CONTENT, _
@@ -883,7 +883,7 @@ Public Class DisplayForm
     Public ReadOnly Property CanClose() As Boolean
         Get
             ' A window that is logging a test reports that it cannot close.
-            CanClose = (Not m_SavingFile)
+            CanClose = (Not m_LoggingTest)
         End Get
     End Property
 

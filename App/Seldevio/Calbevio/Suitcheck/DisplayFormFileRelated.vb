@@ -535,13 +535,13 @@ Partial Public Class DisplayForm
 
     'Graphing methods
     Private Sub DisableTimerAdvise()
-        ' m_SavingFile tracks the DriverTimer subscription. CanClose and OnClosing read it.
-        m_SavingFile = False
+        ' m_LoggingTest tracks the DriverTimer subscription. CanClose and OnClosing read it.
+        m_LoggingTest = False
         RemoveHandler driver.adviseTimerTick, AddressOf DriverTimer
     End Sub
 
     Private Sub EnableTimerAdvise()
-        m_SavingFile = True
+        m_LoggingTest = True
         AddHandler driver.adviseTimerTick, AddressOf DriverTimer
     End Sub
 
